@@ -1,0 +1,4 @@
+Namespace ___zalroto
+Module StaticHelpers
+End Module
+End Namespace

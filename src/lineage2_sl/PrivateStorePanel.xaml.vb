@@ -1,0 +1,476 @@
+Imports System.Windows
+Imports System.Windows.Input
+Imports System.Windows.Media
+Imports System.Windows.Controls
+
+Namespace lineage2_sl
+Partial Public NotInheritable Class PrivateStorePanel
+    Inherits UserControl
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+    Public Sub RefreshPanel(ByVal a As Double, ByVal b As Double)
+        AddButton.Content = ClientState.Text003
+        RemoveButton.Content = ClientState.Text004
+        TitleLabel.Content = ClientState.Text006
+        ConfirmButton.Content = ClientState.Text005
+        CloseButton.Content = ClientState.Text002
+        CType(OfferGrid.Columns(1), DataGridTextColumn).Header = ClientState.Text009
+        CType(OfferGrid.Columns(2), DataGridTextColumn).Header = ClientState.Text010
+        CType(OfferGrid.Columns(3), DataGridTextColumn).Header = ClientState.Text011
+        CType(CartGrid.Columns(1), DataGridTextColumn).Header = ClientState.Text009
+        CType(CartGrid.Columns(2), DataGridTextColumn).Header = ClientState.Text010
+        CType(CartGrid.Columns(3), DataGridTextColumn).Header = ClientState.Text011
+
+        If ServiceLocator.GameClient.Session.IsBusy Then
+            CType(Me.TabHost.Items(0), TabItem).Header = ClientState.Text021
+            Me.OfferTitleLabel.Content = ClientState.Text026
+            Me.OfferSumLabel.Content = ClientState.Text026
+            Me.FirstHintLabel.Visibility = Visibility.Collapsed
+            Me.BalanceTextBox.Visibility = Visibility.Collapsed
+            Me.SecondHintLabel.Visibility = Visibility.Collapsed
+            Me.MoneyTextBox.Visibility = Visibility.Collapsed
+            Me.OptionCheckBox.Visibility = Visibility.Collapsed
+            Me.OptionComboBox.Visibility = Visibility.Collapsed
+            CType(Me.OfferGrid.Columns(2), DataGridTextColumn).Visibility = Visibility.Collapsed
+            CType(Me.CartGrid.Columns(2), DataGridTextColumn).Visibility = Visibility.Collapsed
+            VisibilityHelper.Visible(Me.LoadingBar, False)
+        Else
+            CType(Me.OfferGrid.Columns(2), DataGridTextColumn).Visibility = Visibility.Visible
+            CType(Me.CartGrid.Columns(2), DataGridTextColumn).Visibility = Visibility.Visible
+            If ServiceLocator.GameClient.Session.IsStoreLoaded Then
+                Me.OfferTitleLabel.Content = ClientState.Text007
+                Me.OfferSumLabel.Content = ClientState.Text027
+                Me.FirstHintLabel.Content = ClientState.Text028
+                Me.FirstHintLabel.Visibility = Visibility.Visible
+                Me.BalanceTextBox.Visibility = Visibility.Visible
+                Me.SecondHintLabel.Visibility = Visibility.Visible
+                Me.MoneyTextBox.Visibility = Visibility.Visible
+                CType(Me.TabHost.Items(0), TabItem).Header = ClientState.Text020
+                Me.OptionCheckBox.Visibility = Visibility.Visible
+                Me.OptionComboBox.Visibility = Visibility.Visible
+            Else
+                Me.OfferTitleLabel.Content = ClientState.Text007
+                Me.OfferSumLabel.Content = ClientState.Text029
+                Me.FirstHintLabel.Content = ClientState.Text030
+                Me.FirstHintLabel.Visibility = Visibility.Visible
+                Me.BalanceTextBox.Visibility = Visibility.Visible
+                Me.SecondHintLabel.Visibility = Visibility.Visible
+                Me.MoneyTextBox.Visibility = Visibility.Visible
+                CType(Me.TabHost.Items(0), TabItem).Header = ClientState.Text016
+                If ServiceLocator.GameClient.Session.ItemCount = 0 Then
+                    Me.OptionCheckBox.Visibility = Visibility.Visible
+                    Me.OptionComboBox.Visibility = Visibility.Visible
+                Else
+                    Me.OptionCheckBox.Visibility = Visibility.Collapsed
+                    Me.OptionComboBox.Visibility = Visibility.Collapsed
+                End If
+            End If
+            Me.LoadingBar.Maximum = a
+            Me.LoadingBar.Value = b
+            VisibilityHelper.Visible(Me.LoadingBar, True)
+        End If
+        Me.MoneyTextBox.Text = String.Format("{0}", ServiceLocator.GameClient.Session.AdenaTotal)
+        Dim drr As New List(Of ProtocolSession.ListingEntry)
+        Dim cost As ULong
+        Dim entry As ProtocolSession.ListingEntry
+        For v As Integer = 0 To ServiceLocator.GameClient.Session._warehouseItems.Count - 1
+            entry = New ProtocolSession.ListingEntry(ServiceLocator.GameClient.Session._warehouseItems(v).name, ServiceLocator.GameClient.Session._warehouseItems(v).count.ToString, ServiceLocator.GameClient.Session._warehouseItems(v).price.ToString, ServiceLocator.GameClient.Session._warehouseItems(v).Key.ToString, ImageResourceLoader.LoadBitmap(ImageResourceLoader.GetIconPath(ServiceLocator.GameClient.Session._warehouseItems(v).ItemId)))
+            entry.Code = ServiceLocator.GameClient.Session._warehouseItems(v).ItemId.ToString
+            drr.Add(entry)
+        Next
+        Me.OfferGrid.ItemsSource = drr
+
+        drr = New List(Of ProtocolSession.ListingEntry)
+        For v As Integer = 0 To ServiceLocator.GameClient.Session._inventoryItems.Count - 1
+            entry = New ProtocolSession.ListingEntry(ServiceLocator.GameClient.Session._inventoryItems(v).name, ServiceLocator.GameClient.Session._inventoryItems(v).count.ToString, String.Format("{0}", ServiceLocator.GameClient.Session._inventoryItems(v).price), ServiceLocator.GameClient.Session._inventoryItems(v).Key.ToString, ImageResourceLoader.LoadBitmap(ImageResourceLoader.GetIconPath(ServiceLocator.GameClient.Session._inventoryItems(v).ItemId)))
+            entry.Code = ServiceLocator.GameClient.Session._inventoryItems(v).ItemId.ToString
+            drr.Add(entry)
+            cost = cost + ServiceLocator.GameClient.Session._inventoryItems(v).price * ServiceLocator.GameClient.Session._inventoryItems(v).count
+        Next
+        If ServiceLocator.GameClient.Session.IsStoreLoaded Then
+            Me.BalanceTextBox.Text = String.Format("{0}", ServiceLocator.GameClient.Session.AdenaTotal - cost)
+        Else
+            Me.BalanceTextBox.Text = String.Format("{0}", ServiceLocator.GameClient.Session.AdenaTotal + cost)
+        End If
+        Me.CartGrid.ItemsSource = drr
+        If Not ProtocolSession.IsVerbose Then VisibilityHelper.Show(Me, True)
+    End Sub
+    Private Sub btDeleteItemSell(ByVal a As Object, ByVal b As RoutedEventArgs) Handles AddButton.Click
+        If Me.OfferGrid.SelectedIndex <> -1 Then
+            Dim drr As List(Of ProtocolSession.ListingEntry) = Me.CartGrid.ItemsSource
+            If drr Is Nothing Then drr = New List(Of ProtocolSession.ListingEntry)
+            If ServiceLocator.GameClient.Session.IsStoreLoaded Then
+                Dim si As ProtocolSession.ListingEntry = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
+                If si.price = StringDecoder.Decode(ChrW(15)) Then Return
+                For Each xx As ProtocolSession.ShopItem In ServiceLocator.GameClient.Session._warehouseItems
+                    If si.objectID = xx.Key.ToString Then
+                        If xx.Enchant = 5 Or xx.Enchant = 4 Then
+                            Dim dd As New ProtocolSession.ListingEntry(si.ItemName, StaticHelpers.ParseNumber(si.count), String.Format("{0}", CLng(StaticHelpers.ParseNumber(si.price))), si.objectID, si.bmp)
+                            drr.Add(dd)
+                        Else
+                            For j As Integer = 0 To CInt(StaticHelpers.ParseNumber(si.count)) - 1
+                                Dim dd As New ProtocolSession.ListingEntry(si.ItemName, CStr(1), String.Format("{0}", CLng(StaticHelpers.ParseNumber(si.price))), si.objectID, si.bmp)
+                                drr.Add(dd)
+                            Next
+                        End If
+                        Exit For
+                    End If
+                Next
+            Else
+                Dim siU As New BuyContext
+                Dim pri As Boolean = True
+                siU.Item = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
+                If siU.Item.price = StringDecoder.Decode(ChrW(15)) Then Return
+                Dim gjp As Integer
+                For index As Integer = 0 To drr.Count - 1
+                    If drr(index).objectID = siU.Item.objectID Then
+                        If siU.Item.count = StringDecoder.Decode(ChrW(18) & ChrW(14)) Then
+                            gjp = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesCartItem)
+                            If Not gjp = -1 Then
+                                siU.Item.count = ServiceLocator.GameClient.Session._warehouseItems(gjp).count.ToString
+                                siU.Item.IsWholeStack = True
+                                drr(index).IsWholeStack = True
+                            Else
+                                siU.Item.count = StringDecoder.Decode(ChrW(15))
+                                siU.Item.IsWholeStack = False
+                                drr(index).IsWholeStack = False
+                            End If
+                        Else
+                            siU.Item.IsWholeStack = False
+                            drr(index).IsWholeStack = False
+                        End If
+                        drr(index).count = (CLng(StaticHelpers.ParseNumber(drr(index).count)) + CLng(StaticHelpers.ParseNumber(siU.Item.count))).ToString
+                        drr(index).price = String.Format("{0}", CLng(StaticHelpers.ParseNumber(siU.Item.price)))
+                        pri = False
+                        Exit For
+                    End If
+                Next
+
+                If pri Then
+                    If siU.Item.count = StringDecoder.Decode(ChrW(18) & ChrW(14)) Then
+                        gjp = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesNewItem)
+                        If Not gjp = -1 Then
+                            siU.Item.count = ServiceLocator.GameClient.Session._warehouseItems(gjp).count.ToString
+                            siU.Item.IsWholeStack = True
+                        Else
+                            siU.Item.count = StringDecoder.Decode(ChrW(15))
+                            siU.Item.IsWholeStack = False
+                        End If
+                        Dim df2 As New ProtocolSession.ListingEntry(siU.Item.ItemName, StaticHelpers.ParseNumber(siU.Item.count), String.Format("{0}", CLng(StaticHelpers.ParseNumber(siU.Item.price))), siU.Item.objectID, siU.Item.bmp)
+                        df2.IsWholeStack = siU.Item.IsWholeStack
+                        drr.Add(df2)
+                    Else
+                        drr.Add(New ProtocolSession.ListingEntry(siU.Item.ItemName, StaticHelpers.ParseNumber(siU.Item.count), String.Format("{0}", CLng(StaticHelpers.ParseNumber(siU.Item.price))), siU.Item.objectID, siU.Item.bmp))
+                    End If
+                End If
+            End If
+            Me.CartGrid.ItemsSource = Nothing
+            Me.CartGrid.ItemsSource = drr
+            Dim cost As ULong = 0
+            For Each ff As ProtocolSession.ListingEntry In drr
+                cost = cost + CULng(StaticHelpers.ParseNumber(ff.price)) * CULng(StaticHelpers.ParseNumber(ff.count))
+            Next
+            If ServiceLocator.GameClient.Session.IsStoreLoaded Then
+                Me.BalanceTextBox.Text = String.Format("{0}", CLng(StaticHelpers.ParseNumber(Me.MoneyTextBox.Text)) - cost)
+            Else
+                Me.BalanceTextBox.Text = String.Format("{0}", CLng(StaticHelpers.ParseNumber(Me.MoneyTextBox.Text)) + cost)
+            End If
+            If Not ServiceLocator.GameClient.Session.IsStoreLoaded Then
+                Dim ff2 As New SellContext
+                Dim indxU As Integer = 0
+                indxU = Me.OfferGrid.SelectedIndex
+                drr = Me.OfferGrid.ItemsSource
+                If drr Is Nothing Then drr = New List(Of ProtocolSession.ListingEntry)
+                ff2.Item = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
+                Dim idx3 As Integer = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf ff2.MatchesSelected)
+                If Not idx3 = -1 Then
+                    ff2.Item.count = Decimal.Subtract(ServiceLocator.GameClient.Session._warehouseItems(idx3).count, CLng(StaticHelpers.ParseNumber(ff2.Item.count))).ToString
+                    ServiceLocator.GameClient.Session._warehouseItems(idx3).count = CLng(StaticHelpers.ParseNumber(ff2.Item.count))
+                    If ServiceLocator.GameClient.Session._warehouseItems(idx3).count = 0 Then
+                        drr.RemoveAt(Me.OfferGrid.SelectedIndex)
+                        indxU = Me.OfferGrid.SelectedIndex - 1
+                    End If
+                End If
+                Me.OfferGrid.ItemsSource = Nothing
+                Me.OfferGrid.ItemsSource = drr
+                Try
+                    Me.OfferGrid.SelectedIndex = If(indxU > 0 And indxU < drr.Count, indxU, 0)
+                    Me.OfferGrid.UpdateLayout()
+                    If Me.OfferGrid.SelectedIndex >= 0 Then
+                        Me.OfferGrid.ScrollIntoView(Me.OfferGrid.SelectedItem, Me.OfferGrid.Columns(0))
+                    End If
+                Catch ex As Exception
+                End Try
+            End If
+        End If
+    End Sub
+    Private Sub btDeleteItemBuy(ByVal a As Object, ByVal b As RoutedEventArgs) Handles RemoveButton.Click
+        If Me.CartGrid.SelectedIndex <> -1 Then
+            Dim drr As List(Of ProtocolSession.ListingEntry)
+            Dim cost As ULong
+            If Not ServiceLocator.GameClient.Session.IsStoreLoaded Then
+                Dim siU As New AddContext
+                drr = Me.OfferGrid.ItemsSource
+                If drr Is Nothing Then drr = New List(Of ProtocolSession.ListingEntry)
+                Dim pri As Boolean = True
+                siU.Item = TryCast(Me.CartGrid.SelectedItem, ProtocolSession.ListingEntry)
+                Dim gjp As Integer = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesWarehouseItem)
+                For index As Integer = 0 To drr.Count - 1
+                    If drr(index).objectID = siU.Item.objectID Then
+                        drr(index).count = (CLng(StaticHelpers.ParseNumber(drr(index).count)) + CLng(StaticHelpers.ParseNumber(siU.Item.count))).ToString
+                        If Not gjp = -1 Then ServiceLocator.GameClient.Session._warehouseItems(gjp).count = CLng(StaticHelpers.ParseNumber(drr(index).count))
+                        pri = False
+                        Exit For
+                    End If
+                Next
+
+                If pri Then
+                    If gjp = -1 Then
+                        gjp = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._inventoryItems, AddressOf siU.MatchesInventoryItem)
+                        ServiceLocator.GameClient.Session._warehouseItems.Add(New ProtocolSession.ShopItem With {.count = ServiceLocator.GameClient.Session._inventoryItems(gjp).count, .Durability = ServiceLocator.GameClient.Session._inventoryItems(gjp).Durability, .ItemId = ServiceLocator.GameClient.Session._inventoryItems(gjp).ItemId, .name = ServiceLocator.GameClient.Session._inventoryItems(gjp).name, .Key = ServiceLocator.GameClient.Session._inventoryItems(gjp).Key, .price = ServiceLocator.GameClient.Session._inventoryItems(gjp).price, .Enchant = ServiceLocator.GameClient.Session._inventoryItems(gjp).Enchant})
+                    Else
+                        ServiceLocator.GameClient.Session._warehouseItems(gjp).count = CLng(StaticHelpers.ParseNumber(siU.Item.count))
+                    End If
+                    drr.Add(New ProtocolSession.ListingEntry(siU.Item.ItemName, StaticHelpers.ParseNumber(siU.Item.count), StaticHelpers.ParseNumber(siU.Item.price), siU.Item.objectID, siU.Item.bmp))
+                End If
+                Me.OfferGrid.ItemsSource = Nothing
+                Me.OfferGrid.ItemsSource = drr
+            End If
+            drr = Me.CartGrid.ItemsSource
+            If drr Is Nothing Then drr = New List(Of ProtocolSession.ListingEntry)
+            drr.RemoveAt(Me.CartGrid.SelectedIndex)
+            Me.CartGrid.ItemsSource = Nothing
+            Me.CartGrid.ItemsSource = drr
+            cost = 0
+            For Each ff As ProtocolSession.ListingEntry In drr
+                cost = cost + CULng(StaticHelpers.ParseNumber(ff.price)) * CULng(StaticHelpers.ParseNumber(ff.count))
+            Next
+            If ServiceLocator.GameClient.Session.IsStoreLoaded Then
+                Me.BalanceTextBox.Text = String.Format("{0}", CLng(StaticHelpers.ParseNumber(Me.MoneyTextBox.Text)) - cost)
+            Else
+                Me.BalanceTextBox.Text = String.Format("{0}", CLng(StaticHelpers.ParseNumber(Me.MoneyTextBox.Text)) + cost)
+            End If
+        End If
+    End Sub
+
+    Private Sub btConfirm(ByVal a As Object, ByVal b As RoutedEventArgs) Handles ConfirmButton.Click
+        Dim drr As List(Of ProtocolSession.ListingEntry) = Me.CartGrid.ItemsSource
+        If drr Is Nothing Then drr = New List(Of ProtocolSession.ListingEntry)
+        Dim dc As New SendRequest
+        dc.Items = drr
+        dc.msg = Me.MessageBox.Text
+        dc.OptionIndex = If(Me.OptionCheckBox.IsChecked And Me.OptionCheckBox.Visibility = Visibility.Visible, Me.OptionComboBox.SelectedIndex + 1, 0)
+        ServiceLocator.GameClient.Session.Post(AddressOf Me.SubmitRequest, dc)
+        VisibilityHelper.Close(Me)
+    End Sub
+    Public NotInheritable Class SendRequest
+        Public Items As List(Of ProtocolSession.ListingEntry)
+        Public msg As String
+        Public OptionIndex As Integer
+    End Class
+    Partial Friend NotInheritable Class BuyContext
+        Public Item As ProtocolSession.ListingEntry
+    End Class
+    Partial Friend NotInheritable Class SellContext
+        Public Item As ProtocolSession.ListingEntry
+    End Class
+    Partial Friend NotInheritable Class AddContext
+        Public Item As ProtocolSession.ListingEntry
+    End Class
+    Public Sub SubmitRequest(ByVal dd As SendRequest)
+        Dim writer As New PacketWriter
+        writer.Start()
+        Select Case ServiceLocator.GameClient.Session.Phase
+            Case ProtocolSession.SessionState.Buying
+                Dim ix As List(Of ItemInfo) = toItemPrivateSS1(dd.Items)
+                writer.WriteBuyList(0, dd.msg, dd.OptionIndex, ix)
+            Case ProtocolSession.SessionState.Selling
+                Dim ix As List(Of ItemInfo) = toItemPrivateSS2(dd.Items)
+                writer.WriteSellList(0, dd.msg, dd.OptionIndex, 0, ix)
+            Case ProtocolSession.SessionState.PackageSelling
+                Dim ix As List(Of ItemInfo) = toItemPrivateSS2(dd.Items)
+                writer.WriteSellList(0, dd.msg, dd.OptionIndex, 1, ix)
+            Case ProtocolSession.SessionState.DwarvenCrafting
+                Dim ix As List(Of ItemInfo) = toItemPrivateSPF(dd.Items)
+                writer.WriteCraftList(0, dd.msg, ix)
+            Case ProtocolSession.SessionState.CommonCrafting
+                Dim ix As List(Of ItemInfo) = toItemPrivateSPF(dd.Items)
+                writer.WriteCraftList(1, dd.msg, ix)
+        End Select
+        writer.Finish()
+        ClientState.VisualScript.Send(writer.ToArray())
+        writer.Close()
+    End Sub
+    Private Function toItemPrivateSPF(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
+        Dim rt As New List(Of ItemInfo)
+        Dim nx As ItemInfo
+        For Each sm22 As ProtocolSession.ListingEntry In dd
+            Dim n() As String = ImageResourceLoader.GetRecipeFields(CUInt(sm22.objectID))
+            If Not n(1) = StringDecoder.Decode(ChrW(15)) Then
+                nx = New ItemInfo
+                nx.id = CUInt(n(4))
+                nx.SuccessRate = CByte(n(7))
+                nx.price = CLng(StaticHelpers.ParseNumber(sm22.price))
+                rt.Add(nx)
+            End If
+        Next
+        Return rt
+    End Function
+    Private Function toItemPrivateSS1(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
+        Dim mm As ProtocolSession.ItemInfo
+        Dim rt As New List(Of ItemInfo)
+        Dim nx As ItemInfo
+        For Each sm22 As ProtocolSession.ListingEntry In dd
+            mm = ServiceLocator.GameClient.Session.FindInventoryItem(CInt(sm22.objectID))
+            If Not mm Is Nothing Then
+                nx = New ItemInfo
+                nx.id = mm.Level
+                nx.count = CLng(StaticHelpers.ParseNumber(sm22.count))
+                nx.price = CLng(StaticHelpers.ParseNumber(sm22.price))
+                nx.EnchantLevel = mm.EnchantLevel
+                nx.AttackElementType = mm.AttackElementType
+                nx.AttackElementPower = mm.AttackElementPower
+                For I As Integer = 0 To 5
+                    nx.Resistances(I) = mm.Resistances(I)
+                Next
+                rt.Add(nx)
+                Continue For
+            End If
+            mm = ServiceLocator.GameClient.Session.FindWarehouseItem(CUInt(sm22.objectID))
+            If Not mm Is Nothing Then
+                nx = New ItemInfo
+                nx.id = mm.Level
+                nx.count = CLng(StaticHelpers.ParseNumber(sm22.count))
+                nx.price = CLng(StaticHelpers.ParseNumber(sm22.price))
+                nx.EnchantLevel = mm.EnchantLevel
+                nx.AttackElementType = mm.AttackElementType
+                nx.AttackElementPower = mm.AttackElementPower
+                For I As Integer = 0 To 5
+                    nx.Resistances(I) = mm.Resistances(I)
+                Next
+                rt.Add(nx)
+            End If
+        Next
+        Return rt
+    End Function
+    Private Function toItemPrivateSS2(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
+        Dim mm As ProtocolSession.ItemInfo
+        Dim rt As New List(Of ItemInfo)
+        Dim nx As ItemInfo
+        For Each sm22 As ProtocolSession.ListingEntry In dd
+            mm = ServiceLocator.GameClient.Session.FindInventoryItem(CInt(sm22.objectID))
+            If Not mm Is Nothing Then
+                nx = New ItemInfo
+                nx.id = mm.Level
+                If sm22.IsWholeStack Then
+                    nx.count = -1
+                Else
+                    nx.count = CLng(StaticHelpers.ParseNumber(sm22.count))
+                End If
+                nx.price = CLng(StaticHelpers.ParseNumber(sm22.price))
+                nx.EnchantLevel = mm.EnchantLevel
+                nx.AttackElementType = mm.AttackElementType
+                nx.AttackElementPower = mm.AttackElementPower
+                For I As Integer = 0 To 5
+                    nx.Resistances(I) = mm.Resistances(I)
+                Next
+                rt.Add(nx)
+            End If
+        Next
+        Return rt
+    End Function
+#Region "Window Control"
+    Private dragStart As Point
+    Private isDragging As Boolean = False
+    Private Sub StartDragMainPage(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles LayoutRoot.MouseLeftButtonDown
+        Me.LayoutRoot.CaptureMouse()
+        dragStart = b.GetPosition(TryCast(a, UIElement))
+        isDragging = True
+        b.Handled = True
+    End Sub
+
+    Private Sub DropDragMainPage(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles LayoutRoot.MouseLeftButtonUp
+        Me.LayoutRoot.ReleaseMouseCapture()
+        If isDragging Then
+            b.Handled = True
+        End If
+        isDragging = False
+    End Sub
+
+    Private Sub MoveDragMainPage(ByVal a As Object, ByVal b As MouseEventArgs) Handles LayoutRoot.MouseMove
+        If isDragging Then
+            Me.TransformMove.X = b.GetPosition(Me).X - dragStart.X
+            Me.TransformMove.Y = b.GetPosition(Me).Y - dragStart.Y
+        End If
+    End Sub
+    Private Sub ParentMove(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles OfferGrid.MouseLeftButtonDown
+        b.Handled = True
+    End Sub
+    Private Sub DisableEventHanle(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles CartGrid.MouseLeftButtonDown
+        b.Handled = True
+    End Sub
+#End Region
+    Private Sub ControlName_CellEditEnded(ByVal sender As Object, ByVal e As DataGridCellEditEndedEventArgs) Handles OfferGrid.CellEditEnded
+        Dim siU As ProtocolSession.ListingEntry = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
+        If Not siU Is Nothing Then
+            Dim ej As Boolean = False
+            If Not StaticHelpers.IsValidCount(siU.count) OrElse Not StaticHelpers.IsValidPrice(siU.price) Then
+                ej = True
+            End If
+            For Each eqx As ProtocolSession.ShopItem In ServiceLocator.GameClient.Session._warehouseItems
+                If eqx.Key.ToString = siU.objectID Then
+                    If ej Then
+                        siU.count = eqx.count.ToString
+                        siU.price = eqx.price.ToString
+                    End If
+                    If ServiceLocator.GameClient.Session.IsBusy Then
+                        If eqx.count <> CUInt(StaticHelpers.ParseNumber(siU.count)) Then
+                            siU.count = eqx.count.ToString
+                        End If
+                    ElseIf ServiceLocator.GameClient.Session.IsStoreLoaded Then
+                        If CULng(StaticHelpers.ParseNumber(siU.count)) < 0 Then
+                            siU.count = eqx.count.ToString
+                        End If
+                        If CULng(StaticHelpers.ParseNumber(siU.count)) * CULng(StaticHelpers.ParseNumber(siU.price)) > CLng(StaticHelpers.ParseNumber(Me.BalanceTextBox.Text)) Then
+                            siU.price = String.Format("{0}", If(CLng(StaticHelpers.ParseNumber(Me.BalanceTextBox.Text)) > 0, Fix(CLng(StaticHelpers.ParseNumber(Me.BalanceTextBox.Text)) / CULng(StaticHelpers.ParseNumber(siU.count))), 0))
+                        End If
+                    Else
+                        If Not siU.count = StringDecoder.Decode(ChrW(18) & ChrW(14)) AndAlso (eqx.count < CULng(StaticHelpers.ParseNumber(siU.count)) Or CULng(StaticHelpers.ParseNumber(siU.count)) < 0) Then
+                            siU.count = eqx.count.ToString
+                        End If
+                    End If
+                    If CULng(StaticHelpers.ParseNumber(siU.price)) < 0 Then
+                        siU.price = eqx.price.ToString
+                    End If
+                    Exit For
+                End If
+            Next
+        End If
+    End Sub
+    Private Sub TextMsgChangedU(ByVal sender As Object, ByVal e As TextChangedEventArgs) Handles MessageBox.TextChanged
+        If Me.MessageBox.Text.Length > 24 Then
+            Me.MessageBox.Background = New SolidColorBrush(Color.FromArgb(255, 255, 160, 160))
+        Else
+            Me.MessageBox.Background = New SolidColorBrush(Colors.White)
+        End If
+    End Sub
+
+    Private Sub btCloseMainPage(ByVal a As Object, ByVal b As RoutedEventArgs) Handles CloseButton.Click
+        ProtocolSession.IsVerbose = False
+        Select Case ServiceLocator.GameClient.Session.Phase
+            Case ProtocolSession.SessionState.Buying
+                ServiceLocator.GameClient.Session.CloseBuyStore()
+            Case ProtocolSession.SessionState.Selling
+                ServiceLocator.GameClient.Session.CloseSellStore()
+            Case ProtocolSession.SessionState.PackageSelling
+                ServiceLocator.GameClient.Session.CloseSellStore()
+            Case ProtocolSession.SessionState.DwarvenCrafting
+                ServiceLocator.GameClient.Session.CloseCraftStore()
+            Case ProtocolSession.SessionState.CommonCrafting
+                ServiceLocator.GameClient.Session.CloseCraftStore()
+        End Select
+        VisibilityHelper.Close(Me)
+    End Sub
+End Class
+End Namespace
