@@ -154,6 +154,10 @@ Namespace ___zalroto
         Public Sub New()
 
         End Sub
+
+        Public Shared Sub StopMusic()
+            ' Nothing in this program plays sound, so there is no music to stop.
+        End Sub
     #End Region
 
     #Region "TYPES"

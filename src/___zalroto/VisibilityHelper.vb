@@ -27,6 +27,22 @@ Public NotInheritable Class VisibilityHelper
 
     End Sub
 
+    Public Shared Sub Close(UIEL As System.Windows.UIElement)
+        Visible(UIEL, False)
+    End Sub
+
+    Public Shared Sub Show(UIEL As System.Windows.UIElement, modal As Boolean)
+        Visible(UIEL, True)
+    End Sub
+
+    Public Shared Sub aeg(UIEL As System.Windows.UIElement, modal As Boolean)
+        If UIEL.Visibility = System.Windows.Visibility.Visible Then
+            Close(UIEL)
+        Else
+            Show(UIEL, modal)
+        End If
+    End Sub
+
 End Class
 
 End Namespace

@@ -65,7 +65,7 @@ Partial Public NotInheritable Class App
         End Sub
 
         Public Sub Initialize() Implements IInitializer.Initialize
-            AddHandler _mainWindow.Closing, AddressOf Window_Closing
+            AddHandler _mainWindow.Closing, AddressOf CType(_application.RootVisual, MainPage).OnWindowClosing
         End Sub
     End Class
 

@@ -16,7 +16,7 @@ Partial Public NotInheritable Class MainPage
     ''' then the auto-start flag, one item per line. The grid is closed only after the storage block
     ''' completes without throwing.
     ''' </summary>
-    Private Sub SaveSettings(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles CtlButton25.Click
+    Private Sub SaveSettings(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles FirstActionButton.Click
         ' Tab indexes 0 to 5 pick BinaryValue01 to BinaryValue06; any other index matches no case,
         ' so no value changes but the file is still rewritten below.
         Select Case MainTabs.SelectedIndex

@@ -115,7 +115,7 @@ Partial Public NotInheritable Class MainPage
         End If
     End Sub
 
-    Private Sub OnFirstOptionClick(sender As Object, e As RoutedEventArgs) Handles CtlButton62.Click
+    Private Sub OnFirstOptionClick(sender As Object, e As RoutedEventArgs) Handles Button50.Click
         ProtocolSession.IsVerbose = False
         Controller.akd(0UI)
         VisibilityHelper.Close(HeaderGrid)
@@ -128,7 +128,7 @@ Partial Public NotInheritable Class MainPage
         End If
     End Sub
 
-    Private Sub OnSecondOptionClick(sender As Object, e As RoutedEventArgs) Handles CtlButton63.Click
+    Private Sub OnSecondOptionClick(sender As Object, e As RoutedEventArgs) Handles Button52.Click
         ProtocolSession.IsVerbose = False
         Controller.akd(1UI)
         VisibilityHelper.Close(HeaderGrid)
@@ -142,7 +142,7 @@ Partial Public NotInheritable Class MainPage
         End If
     End Sub
 
-    Private Sub OnWindowClosing(sender As Object, e As ClosingEventArgs)
+    Friend Sub OnWindowClosing(sender As Object, e As ClosingEventArgs)
         If Application.Current.IsRunningOutOfBrowser AndAlso MessageBox.Show(StringDecoder.bfd("~MZ" & ChrW(31) & "FPJ" & ChrW(31) & "LJMZ" & ChrW(31) & "FPJ" & ChrW(31) & "H^QK" & ChrW(31) & "KP" & ChrW(31) & "\SPLZ" & ChrW(31) & "KWVL" & ChrW(31) & "^OOSV\^KVPQ" & ChrW(17)), StringDecoder.bfd("~OOSV\^KVPQ" & ChrW(31) & "lWJK[PHQ"), MessageBoxButton.OKCancel) <> MessageBoxResult.OK Then
             e.Cancel = True
         End If
@@ -165,13 +165,13 @@ Partial Public NotInheritable Class MainPage
         If confirmed Then
             Dim item As ProtocolSession.ListingEntry = TryCast(CtlDataGrid6.SelectedItem, ProtocolSession.ListingEntry)
             If item IsNot Nothing Then
-                Controller.aki(CUInt(item.objectID), CULng(StaticHelpers.afp(item.count)))
+                Controller.aki(CUInt(item.objectID), CULng(StaticHelpers.ParseNumber(item.count)))
             End If
             Controller.ajx()
         End If
     End Sub
 
-    Private Sub OnSaveLogClick(sender As Object, e As RoutedEventArgs) Handles CtlButton35.Click
+    Private Sub OnSaveLogClick(sender As Object, e As RoutedEventArgs) Handles EleventhActionButton.Click
         Dim result As Boolean?
         Dim dialog As New SaveFileDialog()
         dialog.Filter = StringDecoder.bfd("")
@@ -188,7 +188,7 @@ Partial Public NotInheritable Class MainPage
         End If
     End Sub
 
-    Private Sub OnLoadFileClick(sender As Object, e As RoutedEventArgs) Handles CtlButton36.Click
+    Private Sub OnLoadFileClick(sender As Object, e As RoutedEventArgs) Handles TwelfthActionButton.Click
         Dim dialog As New OpenFileDialog()
         dialog.Filter = StringDecoder.bfd("")
         dialog.Multiselect = False
@@ -211,12 +211,12 @@ Partial Public NotInheritable Class MainPage
         If Not (CtlDataGrid3.SelectedIndex = -1) And e.Column Is CtlDataGrid3.Columns(1) Then
             Dim item As ProtocolSession.ListingEntry = TryCast(CtlDataGrid3.SelectedItem, ProtocolSession.ListingEntry)
             If item IsNot Nothing Then
-                Controller.ajp(CUInt(item.objectID), CULng(StaticHelpers.afp(item.count)))
+                Controller.ajp(CUInt(item.objectID), CULng(StaticHelpers.ParseNumber(item.count)))
             End If
         End If
     End Sub
 
-    Private Sub OnCopyLogClick(sender As Object, e As RoutedEventArgs) Handles CtlButton26.Click
+    Private Sub OnCopyLogClick(sender As Object, e As RoutedEventArgs) Handles SecondActionButton.Click
         ShowStateDump()
         If ClientState.ServerNames IsNot Nothing Then
             Dim builder As New StringBuilder()
@@ -229,14 +229,14 @@ Partial Public NotInheritable Class MainPage
         End If
     End Sub
 
-    Private Sub OnLinkMouseUp(sender As Object, e As MouseButtonEventArgs) Handles CtlLabel13.MouseLeftButtonDown
+    Private Sub OnLinkMouseUp(sender As Object, e As MouseButtonEventArgs) Handles ClickableLabel.MouseLeftButtonDown
         HtmlPage.Window.Navigate(New Uri(StringDecoder.bfd("") & ClientState.ResourceKey & StringDecoder.bfd(ChrW(16) & "VQYP]PK" & ChrW(16))), StringDecoder.bfd("`}S^QT"))
     End Sub
 
     Private Sub ReservedHandler()
     End Sub
 
-    Private Sub OnIdleClick(sender As Object, e As RoutedEventArgs) Handles CtlButton67.Click
+    Private Sub OnIdleClick(sender As Object, e As RoutedEventArgs) Handles Button59.Click
     End Sub
 
     Private Sub OnTextChangedHighlight(sender As Object, e As TextChangedEventArgs) Handles CtlTextBox5.TextChanged
@@ -247,7 +247,7 @@ Partial Public NotInheritable Class MainPage
         End If
     End Sub
 
-    Private Sub OnKeyDownSuppress(sender As Object, e As KeyEventArgs) Handles CtlGrid14.KeyDown
+    Private Sub OnKeyDownSuppress(sender As Object, e As KeyEventArgs) Handles lock.KeyDown
         e.Handled = True
     End Sub
 
@@ -255,30 +255,30 @@ Partial Public NotInheritable Class MainPage
         ServiceLocator.sf.ara(LauncherWindow.LauncherPhase.Downloading, e.ProgressPercentage * 8.0 / 100.0)
     End Sub
 
-    Private Sub OnStartGameClick(sender As Object, e As RoutedEventArgs) Handles CtlButton64.Click
+    Private Sub OnStartGameClick(sender As Object, e As RoutedEventArgs) Handles Button62.Click
         VisibilityHelper.Close(HeaderGrid)
-        ServiceLocator.GameClient.Vb.aib()
+        ServiceLocator.GameClient.Session.aib()
         ServiceLocator.GameClient.ado(MainScreen.EventCode.StartGame, True)
     End Sub
 
-    Private Sub OnScriptClick(sender As Object, e As RoutedEventArgs) Handles CtlButton66.Click
+    Private Sub OnScriptClick(sender As Object, e As RoutedEventArgs) Handles scriptButton.Click
         VisibilityHelper.aeg(ClientState.VisualScript, False)
     End Sub
 
     Private Sub OnStopClick2(sender As Object, e As RoutedEventArgs) Handles MailButton.Click
         VisibilityHelper.Close(HeaderGrid)
-        ServiceLocator.GameClient.Vb.ako()
+        ServiceLocator.GameClient.Session.ako()
     End Sub
 
     Private Sub img1_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
         Dim entry As ProtocolSession.ListingEntry = TryCast(CtlDataGrid6.SelectedItem, ProtocolSession.ListingEntry)
         If entry IsNot Nothing Then
-            ServiceLocator.GameClient.Vb.aid(AddressOf HandleObjectEvent, entry)
+            ServiceLocator.GameClient.Session.aid(AddressOf HandleObjectEvent, entry)
         End If
     End Sub
 
     Private Sub ResetConnection()
-        ServiceLocator.GameClient.Vb.akb()
+        ServiceLocator.GameClient.Session.akb()
     End Sub
 
     Private Sub ComboBox_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)

@@ -59,6 +59,7 @@ Partial Public NotInheritable Class MainPage
         End Property
     End Class
     Public Delegate Sub NameCallback(ByVal name As String)
+    Public Delegate Sub ItemAction(Of T)(ByVal item As T)
     Public Delegate Sub IdStringCallback(ByVal type As UInteger, ByVal name As String)
     Public NotInheritable Class ResourceHolder
     End Class

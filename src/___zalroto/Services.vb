@@ -1,0 +1,72 @@
+Imports System.Windows
+Imports System.Windows.Controls
+
+Namespace ___zalroto
+Public NotInheritable Class ServiceLocator
+    Public Shared Theme As Control
+    Public Shared SyncContext As New UiContext
+    Public Shared GameClient As MainScreen
+    Public Shared sf As LauncherWindow
+
+    Public NotInheritable Class UiContext
+        Public Sub Sync(Of T)(action As Action(Of T), arg As T)
+            Dim d = Deployment.Current.Dispatcher
+            If d.CheckAccess() Then
+                action(arg)
+            Else
+                d.BeginInvoke(action, arg)
+            End If
+        End Sub
+    End Class
+End Class
+
+Public NotInheritable Class LauncherWindow
+    Public Enum LauncherPhase
+        Downloading
+    End Enum
+
+    Private ReadOnly _page As MainPage
+
+    Public Sub New(page As MainPage)
+        _page = page
+    End Sub
+
+    Public Sub ara(phase As LauncherPhase, value As Double)
+        _page.ProgressBar1.Value = value
+        _page.TextBlock2.Text = phase.ToString()
+    End Sub
+End Class
+
+Public NotInheritable Class MainScreen
+    Public Enum EventCode
+        StartGame
+    End Enum
+
+    Public Session As ProtocolSession
+    Public Page As MainPage
+    Public StorePanel As New PrivateStorePanel
+    Public Mails As New MailMessageList
+
+    Public Sub ado(code As EventCode, show As Boolean)
+        If code = EventCode.StartGame Then
+            VisibilityHelper.Visible(Page.ServerGrid, Not show)
+            VisibilityHelper.Visible(Page.OptionsGrid, show)
+            VisibilityHelper.Visible(Page.CtlTabControl4, show)
+        End If
+    End Sub
+End Class
+
+Public NotInheritable Class ScriptRunner
+    Inherits UserControl
+
+    Public Shared AutoStart As Boolean
+
+    Public Sub New()
+        Visibility = Visibility.Collapsed
+    End Sub
+
+    Public Sub Send(data As Byte())
+        ServiceLocator.GameClient.Session.Send(data)
+    End Sub
+End Class
+End Namespace
