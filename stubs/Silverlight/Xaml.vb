@@ -58,6 +58,9 @@ Namespace System.Windows
 
         Private Sub Apply(o As Object, el As XElement)
             Dim type = o.GetType()
+            For Each a In el.Attributes().Where(AddressOf IsName)
+                Register(o, a.Value)
+            Next
             For Each node In el.Nodes()
                 Dim child = TryCast(node, XElement)
                 If TypeOf node Is XText Then
@@ -77,10 +80,8 @@ Namespace System.Windows
                 For Each a In el.Attributes()
                     Dim name = a.Name.LocalName, ev = type.GetEvent(name)
                     If a.IsNamespaceDeclaration OrElse (ev IsNot Nothing) <> events Then Continue For
-                    If a.Name.NamespaceName = XamlNs AndAlso name = "Class" Then Continue For
-                    If name = "Name" AndAlso (a.Name.NamespaceName = XamlNs OrElse a.Name.NamespaceName = "") Then
-                        Register(o, a.Value)
-                    ElseIf a.Name.NamespaceName <> "" Then
+                    If IsName(a) OrElse (a.Name.NamespaceName = XamlNs AndAlso name = "Class") Then Continue For
+                    If a.Name.NamespaceName <> "" Then
                         Throw Fail("unknown attribute " & a.Name.ToString())
                     ElseIf ev IsNot Nothing Then
                         Dim m = _root.GetType().GetMethod(a.Value, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
@@ -92,6 +93,10 @@ Namespace System.Windows
                 Next
             Next
         End Sub
+
+        Private Shared Function IsName(a As XAttribute) As Boolean
+            Return a.Name.LocalName = "Name" AndAlso (a.Name.NamespaceName = XamlNs OrElse a.Name.NamespaceName = "")
+        End Function
 
         Private Function Prop(type As Type, name As String) As PropertyInfo
             Dim p = type.GetProperty(name)
