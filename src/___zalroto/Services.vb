@@ -63,6 +63,7 @@ Public NotInheritable Class ScriptRunner
 
     Public Sub New()
         Visibility = Visibility.Collapsed
+        Name = "script"
     End Sub
 
     Public Sub Send(data As Byte())

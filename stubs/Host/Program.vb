@@ -103,6 +103,8 @@ Module Program
         If TypeOf el Is TextBox OrElse TypeOf el Is TextBlock Then s &= " text=" & Quote(CObj(el).Text)
         If TypeOf el Is ContentControl AndAlso CObj(el).Content IsNot Nothing AndAlso Not TypeOf CObj(el).Content Is UIElement Then s &= " content=" & Quote(CObj(el).Content.ToString())
         If TypeOf el Is ToggleButton Then s &= " checked=" & CObj(el).IsChecked.ToString()
+        If TypeOf el Is Control AndAlso Not CObj(el).IsEnabled Then s &= " disabled"
+        If TypeOf el Is TextBox AndAlso CObj(el).Background IsNot Nothing Then s &= " background=" & String.Join(",", CObj(el).Background.Color.R, CObj(el).Background.Color.G, CObj(el).Background.Color.B)
         If TypeOf el Is Selector Then s &= " selected=" & CObj(el).SelectedIndex
         If TypeOf el Is ItemsControl Then
             Dim source = CType(el, ItemsControl).ItemsSource
