@@ -333,6 +333,7 @@ Public NotInheritable Class SocketClient
     Public Sub Close()
         Dim s As Socket = _socket
         _socket = Nothing
+        If s IsNot Nothing AndAlso s.Connected Then s.Shutdown(SocketShutdown.Both)
         If s IsNot Nothing Then s.Close()
     End Sub
 End Class
