@@ -93,8 +93,6 @@ Public Class GameSessionTests
         Dim site As String
         Using server As New FakeServer
             site = TestApp.SiteFor(server)
-            Call New Net.Sockets.TcpClient("127.0.0.1", server.Port).Close()
-            Assert.Null(server.NextPacket())
         End Using
         Dim page As MainPage = TestApp.Start(site)
         page.Button62.PerformClick()

@@ -71,9 +71,9 @@ Public NotInheritable Class FakeServer
     End Property
 
     Private Sub Accepted(result As IAsyncResult)
-        _client = _listener.EndAcceptTcpClient(result)
-        Dim stream As NetworkStream = _client.GetStream()
         Try
+            _client = _listener.EndAcceptTcpClient(result)
+            Dim stream As NetworkStream = _client.GetStream()
             Do
                 Dim header(1) As Byte
                 stream.ReadExactly(header, 0, 2)
