@@ -70,4 +70,14 @@ Public NotInheritable Class ScriptRunner
         ServiceLocator.GameClient.Session.Send(data)
     End Sub
 End Class
+
+' Silverlight's WebClient reports progress while OpenReadAsync reads; .NET's reports none: report the stream once it is in.
+Public NotInheritable Class ProgressWebClient
+    Inherits Net.WebClient
+
+    Protected Overrides Sub OnOpenReadCompleted(e As Net.OpenReadCompletedEventArgs)
+        If e.Error Is Nothing AndAlso Not e.Cancelled Then OnDownloadProgressChanged(Activator.CreateInstance(GetType(Net.DownloadProgressChangedEventArgs), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, New Object() {100, Nothing, 0L, 0L}, Nothing))
+        MyBase.OnOpenReadCompleted(e)
+    End Sub
+End Class
 End Namespace

@@ -28,7 +28,7 @@ Partial Public NotInheritable Class MainPage
         LayoutRoot.Children.Add(ClientState.VisualScript)
         ClientState.ResourceKey = New Uri(CurrentApplication.Host.Source, ".").AbsoluteUri.TrimEnd("/"c)
 
-        Dim data As New Net.WebClient()
+        Dim data As New ProgressWebClient()
         AddHandler data.DownloadProgressChanged, AddressOf OnDownloadProgress
         AddHandler data.OpenReadCompleted, AddressOf OnDataDownloadCompleted
         data.OpenReadAsync(New Uri(CurrentApplication.Host.Source, "data.zip"))
