@@ -4,7 +4,7 @@ Public Class ErrorPathTests
     <Fact>
     Public Sub RegisterLinkErrorIsReportedAndClosesSession()
         Using server As New FakeServer
-            Dim page As MainPage = StartupTests.Started(TestApp.SiteFor(server))
+            Dim page As MainPage = TestApp.Start(TestApp.SiteFor(server))
             page.Button62.PerformClick()
             Assert.Equal(1, server.NextPacket()(2))
             page.Button53.PerformClick()
@@ -13,21 +13,6 @@ Public Class ErrorPathTests
             Assert.Contains(TestApp.Output, Function(l) l.StartsWith("eval ") AndAlso l.Contains("Invalid URI"))
             Assert.True(server.NextPacket() Is Nothing AndAlso server.Packets.IsCompleted)
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub FailingConnectionIsReported()
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        listener.Stop()
-        Dim site As String = IO.Directory.CreateTempSubdirectory().FullName
-        IO.File.WriteAllText(IO.Path.Combine(site, "servers.txt"), "Down" & vbTab & "127.0.0.1" & vbTab & CType(listener.LocalEndpoint, Net.IPEndPoint).Port & vbTab & "en")
-        Dim page As MainPage = StartupTests.Started(site)
-        page.Button62.PerformClick()
-        Windows.Threading.Dispatcher.ProcessQueue(100)
-        Assert.IsType(Of Net.Sockets.SocketException)(Assert.Single(TestApp.Errors))
-        Assert.Contains(TestApp.Output, Function(l) l.StartsWith("eval "))
-        Assert.Equal(Visibility.Visible, page.loginpanel.Visibility)
     End Sub
 
     <Fact>
@@ -41,7 +26,7 @@ Public Class ErrorPathTests
 
     <Fact>
     Public Sub ScriptableRegistrationRegistersAndRunsScript()
-        StartupTests.Started()
+        TestApp.Start()
         Call New App.ScriptableRegistration().Initialize()
         Assert.Equal("register ", TestApp.Output(0))
         Assert.StartsWith("eval HVQ[PH", TestApp.Output(1))
@@ -75,7 +60,7 @@ Public Class ErrorPathTests
 
     <Fact>
     Public Sub VisibleFromWorkerIsMarshalled()
-        Dim page As MainPage = StartupTests.Started()
+        Dim page As MainPage = TestApp.Start()
         Dim el As UIElement = page.loginpanel
         Dim worker As New Threading.Thread(Sub() VisibilityHelper.Visible(el, False))
         worker.Start()

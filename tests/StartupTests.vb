@@ -9,19 +9,9 @@ Public Class StartupTests
         Assert.Empty(TestApp.Errors)
     End Sub
 
-    Friend Shared Function Started(Optional site As String = Nothing, Optional outOfBrowser As Boolean = False) As MainPage
-        Windows.Threading.Dispatcher.ProcessQueue(300)
-        Dim page As MainPage = TestApp.Start(site, outOfBrowser)
-        For i As Integer = 1 To 50
-            If page.loginProcess.Visibility = Visibility.Collapsed Then Exit For
-            Windows.Threading.Dispatcher.ProcessQueue(100)
-        Next
-        Return page
-    End Function
-
     <Fact>
     Public Sub DownloadsFillAndEnableServerList()
-        Dim page As MainPage = Started()
+        Dim page As MainPage = TestApp.Start()
         Assert.Equal({"Test server", "Second server"}, page.LoginServerIndex.ItemsSource)
         Assert.True(page.LoginServerIndex.IsEnabled)
         Assert.Equal(0, page.LoginServerIndex.SelectedIndex)
@@ -35,7 +25,7 @@ Public Class StartupTests
 
     <Fact>
     Public Sub MissingFilesStillEndTheStartUp()
-        Dim page As MainPage = Started(IO.Directory.CreateTempSubdirectory().FullName)
+        Dim page As MainPage = TestApp.Start(IO.Directory.CreateTempSubdirectory().FullName)
         Assert.False(page.LoginServerIndex.IsEnabled)
         Assert.Equal(Visibility.Collapsed, page.loginProcess.Visibility)
         Assert.Empty(TestApp.Errors)
@@ -43,7 +33,7 @@ Public Class StartupTests
 
     <Fact>
     Public Sub ServerChoiceIsRememberedThenBlankFileNameFails()
-        Dim page As MainPage = Started()
+        Dim page As MainPage = TestApp.Start()
         page.LoginServerIndex.SelectedIndex = 1
         Windows.Threading.Dispatcher.ProcessQueue(50)
         Assert.Equal(1, ClientState.LoginServerIndex)
@@ -57,7 +47,7 @@ Public Class StartupTests
 
     <Fact>
     Public Sub InstallHidesButtonAndTellsWhenInstalled()
-        Dim page As MainPage = Started()
+        Dim page As MainPage = TestApp.Start()
         Dim shown As New List(Of String)
         MessageBox.Answer = Function(t, c, b)
                                 shown.Add(t)
@@ -73,7 +63,7 @@ Public Class StartupTests
 
     <Fact>
     Public Sub ClosingOutOfBrowserAsksFirst()
-        Started(outOfBrowser:=True)
+        TestApp.Start(outOfBrowser:=True)
         Dim answer As MessageBoxResult = MessageBoxResult.Cancel
         MessageBox.Answer = Function(t, c, b) answer
         Assert.False(Application.Current.MainWindow.RaiseClosing())

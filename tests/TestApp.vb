@@ -38,7 +38,10 @@ Module TestApp
         app.RaiseStartup()
         Dim page As MainPage = CType(app.RootVisual, MainPage)
         page.RaiseLoaded()
-        Dispatcher.ProcessQueue(300)
+        For i As Integer = 1 To 50
+            Dispatcher.ProcessQueue(100)
+            If page.loginProcess.Visibility = Visibility.Collapsed Then Exit For
+        Next
         Return page
     End Function
 
