@@ -7,7 +7,7 @@ Public Class GameSessionTests
         page.Button62.PerformClick()
         Assert.Equal(New Byte() {3, 0, 1}, server.NextPacket())
         server.Send(&H81, 2UI, 101UI, 57UI, 5L, 10L, 0UI, "Coins", 102UI, 1060UI, 1L, 2L, 0UI, "Potion")
-        Dispatcher.ProcessQueue(300)
+        TestApp.WaitFor(Function() page.DataGrid6.ItemsSource IsNot Nothing)
         Return page
     End Function
 

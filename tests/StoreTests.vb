@@ -37,7 +37,7 @@ Public Class StoreTests
         TestApp.Start(TestApp.SiteFor(srv)).Button62.PerformClick()
         srv.NextPacket()
         srv.Send(&H81, 1UI, 7UI, 2369UI, 3L, 100L, 0UI, "Sword")
-        Dispatcher.ProcessQueue(300)
+        TestApp.WaitFor(Function() ServiceLocator.GameClient.Page.DataGrid6.ItemsSource IsNot Nothing)
         Dim s = ServiceLocator.GameClient.Session
         s.Phase = phase
         s.AdenaTotal = 1000
@@ -61,7 +61,7 @@ Public Class StoreTests
             Assert.Equal(Pk(6, 0UI), srv.NextPacket())
             Assert.Equal(Pk(6, 1UI), srv.NextPacket())
             srv.Send(&H82, CByte(1), 5000L, 5UI, 1UI, 7UI, 2369UI, 3L, 100L, 0UI, "Sword", 0UI)
-            Dispatcher.ProcessQueue(300)
+            TestApp.WaitFor(Function() TestApp.Errors.Count > 0)
             Dim s = ServiceLocator.GameClient.Session
             Assert.Equal({"Selling", "5000", "Sword"}, {s.Phase.ToString(), s.AdenaTotal.ToString(), s._warehouseItems(0).name})
             Dim e = Assert.Single(TestApp.Errors)
@@ -207,8 +207,8 @@ Public Class StoreTests
             TestApp.Start(TestApp.SiteFor(srv)).Button62.PerformClick()
             srv.NextPacket()
             srv.Send(&H83, 2UI, 1UI, CByte(0), "Guide", "Welcome", 2UI, CByte(0), "Smith", "Sword")
-            Dispatcher.ProcessQueue(300)
             Dim m = ServiceLocator.GameClient.Mails
+            TestApp.WaitFor(Function() m.Visibility = Visibility.Visible)
             Assert.Equal(Visibility.Visible, m.Visibility)
             m.MessageGrid.SelectedIndex = 1
             Dim mail = CType(m.MessageGrid.SelectedItem, ProtocolSession.MailMessage)
@@ -217,7 +217,7 @@ Public Class StoreTests
             Assert.Equal(Visibility.Collapsed, m.Visibility)
             srv.Send(&H84, 2UI)
             srv.Send(&H83, 0UI)
-            Dispatcher.ProcessQueue(300)
+            TestApp.WaitFor(Function() m.Visibility = Visibility.Visible)
             Assert.True(mail.read)
             Assert.Equal(Visibility.Visible, m.Visibility)
             m.ActionButton.PerformClick()

@@ -38,12 +38,17 @@ Module TestApp
         app.RaiseStartup()
         Dim page As MainPage = CType(app.RootVisual, MainPage)
         page.RaiseLoaded()
-        For i As Integer = 1 To 50
-            Dispatcher.ProcessQueue(100)
-            If page.loginProcess.Visibility = Visibility.Collapsed Then Exit For
-        Next
+        WaitFor(Function() page.loginProcess.Visibility = Visibility.Collapsed)
         Return page
     End Function
+
+    ' Runs the UI queue until the condition holds (replies arrive through it), five seconds at most.
+    Public Sub WaitFor(condition As Func(Of Boolean))
+        For i As Integer = 1 To 100
+            Dispatcher.ProcessQueue(50)
+            If condition() Then Return
+        Next
+    End Sub
 
     ' A site folder whose server list points at a loopback listener the test opens.
     Public Function SiteFor(server As FakeServer) As String
