@@ -7,22 +7,7 @@ Public Class StoreTests
     Private Shared ReadOnly Z As Byte() = New Byte(35) {}
 
     Private Shared Function Pk(opcode As Byte, ParamArray fields() As Object) As Byte()
-        Dim ms As New MemoryStream
-        Dim w As New BinaryWriter(ms, Text.Encoding.Unicode)
-        w.Write(CUShort(0))
-        w.Write(opcode)
-        For Each f As Object In fields
-            Select Case True
-                Case TypeOf f Is String : w.Write(Text.Encoding.Unicode.GetBytes(f & ChrW(0)))
-                Case TypeOf f Is Byte() : w.Write(CType(f, Byte()))
-                Case TypeOf f Is Long : w.Write(CLng(f))
-                Case TypeOf f Is Byte : w.Write(CByte(f))
-                Case Else : w.Write(CUInt(f))
-            End Select
-        Next
-        ms.Position = 0
-        w.Write(CUShort(ms.Length))
-        Return ms.ToArray()
+        Return FakeServer.Packet(opcode, fields)
     End Function
 
     Private Shared Function Row(name As String, count As String, price As String, id As String) As ProtocolSession.ListingEntry

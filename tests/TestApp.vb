@@ -102,6 +102,11 @@ Public NotInheritable Class FakeServer
     End Function
 
     Public Sub Send(opcode As Byte, ParamArray fields() As Object)
+        _client.GetStream().Write(Packet(opcode, fields))
+    End Sub
+
+    ' A packet as the protocol lays it out: Long as i64, Byte as u8, String as UTF-16LE ending with 0, Byte() as is, others as u32.
+    Public Shared Function Packet(opcode As Byte, ParamArray fields() As Object) As Byte()
         Dim ms As New MemoryStream
         Dim w As New BinaryWriter(ms, Text.Encoding.Unicode)
         w.Write(CUShort(0))
@@ -109,6 +114,7 @@ Public NotInheritable Class FakeServer
         For Each f As Object In fields
             Select Case True
                 Case TypeOf f Is String : w.Write(Text.Encoding.Unicode.GetBytes(f & ChrW(0)))
+                Case TypeOf f Is Byte() : w.Write(CType(f, Byte()))
                 Case TypeOf f Is Long : w.Write(CLng(f))
                 Case TypeOf f Is Byte : w.Write(CByte(f))
                 Case Else : w.Write(CUInt(f))
@@ -116,8 +122,8 @@ Public NotInheritable Class FakeServer
         Next
         ms.Position = 0
         w.Write(CUShort(ms.Length))
-        _client.GetStream().Write(ms.ToArray())
-    End Sub
+        Return ms.ToArray()
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _client?.Close()
