@@ -39,11 +39,10 @@ Public Class GameSessionTests
             Assert.Equal(New Byte() {7, 0, 2, 102, 0, 0, 0}, server.NextPacket())
             CType(page.FindName("img1"), UIElement).RaiseMouseLeftButtonUp(0, 0)
             Assert.Equal(New Byte() {7, 0, 4, 102, 0, 0, 0}, server.NextPacket())
-            page.DataGrid3.ItemsSource = New List(Of ProtocolSession.ListingEntry) From {New ProtocolSession.ListingEntry("Shot", "7", "1", "103", Nothing)}
             page.DataGrid3.SelectedIndex = 0
             page.DataGrid3.EditCell(0)
             page.DataGrid3.EditCell(1)
-            Assert.Equal(New Byte() {15, 0, 5, 103, 0, 0, 0, 7, 0, 0, 0, 0, 0, 0, 0}, server.NextPacket())
+            Assert.Equal(New Byte() {15, 0, 5, 101, 0, 0, 0, 5, 0, 0, 0, 0, 0, 0, 0}, server.NextPacket())
             Assert.Empty(TestApp.Errors)
         End Using
     End Sub

@@ -224,7 +224,9 @@ Public NotInheritable Class ProtocolSession
     End Function
 
     Private Sub ShowItems(items As List(Of ShopItem))
-        ServiceLocator.GameClient.Page.CtlDataGrid6.ItemsSource = items.ConvertAll(Function(s) New ListingEntry(s.name, s.count.ToString(), s.price.ToString(), s.Key.ToString(), ImageResourceLoader.LoadBitmap(ImageResourceLoader.GetIconPath(s.ItemId))) With {.Code = s.ItemId.ToString()})
+        Dim rows As List(Of ListingEntry) = items.ConvertAll(Function(s) New ListingEntry(s.name, s.count.ToString(), s.price.ToString(), s.Key.ToString(), ImageResourceLoader.LoadBitmap(ImageResourceLoader.GetIconPath(s.ItemId))) With {.Code = s.ItemId.ToString()})
+        ServiceLocator.GameClient.Page.CtlDataGrid6.ItemsSource = rows
+        ServiceLocator.GameClient.Page.CtlDataGrid3.ItemsSource = rows
     End Sub
 #End Region
 
