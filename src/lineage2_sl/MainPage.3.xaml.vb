@@ -305,6 +305,7 @@ Partial Public NotInheritable Class MainPage
             Dim FW As New StreamWriter(FS)
             FW.WriteLine(ClientState.LoginServerIndex)
             FW.Close()
+            F.Dispose()
             ApplyLocalization()
         End If
 
