@@ -79,7 +79,7 @@ Public Class GameSessionTests
             Assert.Null(server.NextPacket())
             Assert.True(server.Packets.IsAddingCompleted)
             ClientState.ActiveProfile(0).Port = second.Port
-            page.Controller.akb()
+            page.Controller.Reconnect()
             Assert.Equal(New Byte() {3, 0, 1}, second.NextPacket())
             ProtocolSession.uninit()
             Assert.Null(second.NextPacket())

@@ -6,10 +6,6 @@ Public NotInheritable Class StringDecoder
     Public Shared Function Decode(s As String) As String
         Return s
     End Function
-
-    Public Shared Function bfd(s As String) As String
-        Return s
-    End Function
 End Class
 
 Public NotInheritable Class ClientState

@@ -27,7 +27,7 @@ Namespace ___zalroto
         Private stats5 As UInteger()
     #End Region
 
-        Private clientTag As String = StringDecoder.bfd("") & ByteStringConverter.afl(0)
+        Private clientTag As String = StringDecoder.Decode("") & ByteStringConverter.IntegerToString(0)
 
         Public ServerHost As String
 
@@ -51,8 +51,8 @@ Namespace ___zalroto
         Private singleByte(0) As Byte
         Private workBuffer(&H2000) As Byte
 
-        Private text1 As String = StringDecoder.bfd("")
-        Private text2 As String = StringDecoder.bfd("")
+        Private text1 As String = StringDecoder.Decode("")
+        Private text2 As String = StringDecoder.Decode("")
     #Region "PACKET SYSTEM"
         Private packetCounter As UInteger
 

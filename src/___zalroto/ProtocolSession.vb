@@ -9,16 +9,16 @@ Imports System.Windows.Media.Imaging
 
 Namespace ___zalroto
 Public NotInheritable Class ProtocolSession
-    Private Const RequestItemList As Byte = &H1
-    Private Const UseItem As Byte = &H2
-    Private Const CrystallizeItem As Byte = &H3
-    Private Const ItemAction As Byte = &H4
-    Private Const TradeItemCount As Byte = &H5
-    Private Const ManageStore As Byte = &H6
+    Private Const ItemListRequest As Byte = &H1
+    Private Const UseItemRequest As Byte = &H2
+    Private Const CrystallizeItemRequest As Byte = &H3
+    Private Const ItemActionRequest As Byte = &H4
+    Private Const TradeItemCountRequest As Byte = &H5
+    Private Const ManageStoreRequest As Byte = &H6
     Private Const CloseBuyStoreRequest As Byte = &H7
     Private Const CloseSellStoreRequest As Byte = &H8
     Private Const CloseCraftStoreRequest As Byte = &H9
-    Private Const ReadMail As Byte = &HA
+    Private Const ReadMailRequest As Byte = &HA
     Private Const ItemListReply As Byte = &H81
     Private Const StoreListReply As Byte = &H82
     Private Const MailListReply As Byte = &H83
@@ -44,7 +44,7 @@ Public NotInheritable Class ProtocolSession
     End Sub
 
     Public Shared Sub uninit()
-        If _current IsNot Nothing Then _current.ako()
+        If _current IsNot Nothing Then _current.Disconnect()
     End Sub
 
     Public ReadOnly Property IsBusy As Boolean
@@ -80,46 +80,46 @@ Public NotInheritable Class ProtocolSession
     End Function
 
 #Region "Requests"
-    Public Sub aib()
+    Public Sub Connect()
         Dim server As ServerEntryList.Entry = ClientState.ActiveProfile(ClientState.LoginServerIndex)
         _socket = New SocketClient(Sub(p) Post(AddressOf OnPacket, p))
         _socket.Connect(server.Host, server.Port)
-        ajx()
+        RequestItemList()
     End Sub
 
-    Public Sub ako()
+    Public Sub Disconnect()
         Dim s As SocketClient = _socket
         _socket = Nothing
         If s IsNot Nothing Then s.Close()
     End Sub
 
-    Public Sub akb()
-        ako()
-        aib()
+    Public Sub Reconnect()
+        Disconnect()
+        Connect()
     End Sub
 
-    Public Sub ajx()
-        Request(RequestItemList)
+    Public Sub RequestItemList()
+        Request(ItemListRequest)
     End Sub
 
-    Public Sub akg(objectId As UInteger)
-        Request(UseItem, objectId)
+    Public Sub UseItem(objectId As UInteger)
+        Request(UseItemRequest, objectId)
     End Sub
 
-    Public Sub aki(objectId As UInteger, count As ULong)
-        Request(CrystallizeItem, objectId, CLng(count))
+    Public Sub CrystallizeItem(objectId As UInteger, count As ULong)
+        Request(CrystallizeItemRequest, objectId, CLng(count))
     End Sub
 
-    Public Sub aih(objectId As UInteger)
-        Request(ItemAction, objectId)
+    Public Sub ItemAction(objectId As UInteger)
+        Request(ItemActionRequest, objectId)
     End Sub
 
-    Public Sub ajp(objectId As UInteger, count As ULong)
-        Request(TradeItemCount, objectId, CLng(count))
+    Public Sub TradeItemCount(objectId As UInteger, count As ULong)
+        Request(TradeItemCountRequest, objectId, CLng(count))
     End Sub
 
-    Public Sub akd(kind As UInteger)
-        Request(ManageStore, kind)
+    Public Sub ManageStore(kind As UInteger)
+        Request(ManageStoreRequest, kind)
     End Sub
 
     Public Sub CloseBuyStore()
@@ -134,8 +134,8 @@ Public NotInheritable Class ProtocolSession
         Request(CloseCraftStoreRequest)
     End Sub
 
-    Public Sub ReadMe(mailId As UInteger)
-        Request(ReadMail, mailId)
+    Public Sub ReadMail(mailId As UInteger)
+        Request(ReadMailRequest, mailId)
     End Sub
 
     Public Sub Send(data As Byte())
@@ -157,10 +157,6 @@ Public NotInheritable Class ProtocolSession
 
     Public Sub Post(Of T)(action As Action(Of T), arg As T)
         _queue.Add(Sub() action(arg))
-    End Sub
-
-    Public Sub aid(Of T)(action As Action(Of T), arg As T)
-        Post(action, arg)
     End Sub
 
     Private Sub RunQueue()

@@ -56,11 +56,11 @@ Partial Public NotInheritable Class ByteStringConverter
         Return ChrW(b)
     End Function
 
-    Public Shared Function afl(n As Integer) As String
+    Public Shared Function IntegerToString(n As Integer) As String
         Return n.ToString()
     End Function
 
-    Public Shared Sub afn(question As String, answer As Action(Of Boolean))
+    Public Shared Sub Confirm(question As String, answer As Action(Of Boolean))
         answer(MessageBox.Show(question, String.Empty, MessageBoxButton.OKCancel) = MessageBoxResult.OK)
     End Sub
 End Class

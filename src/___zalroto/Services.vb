@@ -6,7 +6,7 @@ Public NotInheritable Class ServiceLocator
     Public Shared Theme As Control
     Public Shared SyncContext As New UiContext
     Public Shared GameClient As MainScreen
-    Public Shared sf As LauncherWindow
+    Public Shared Launcher As LauncherWindow
 
     Public NotInheritable Class UiContext
         Public Sub Sync(Of T)(action As Action(Of T), arg As T)
@@ -31,7 +31,7 @@ Public NotInheritable Class LauncherWindow
         _page = page
     End Sub
 
-    Public Sub ara(phase As LauncherPhase, value As Double)
+    Public Sub ShowProgress(phase As LauncherPhase, value As Double)
         _page.ProgressBar1.Value = value
         _page.TextBlock2.Text = phase.ToString()
     End Sub
@@ -47,7 +47,7 @@ Public NotInheritable Class MainScreen
     Public StorePanel As New PrivateStorePanel
     Public Mails As New MailMessageList
 
-    Public Sub ado(code As EventCode, show As Boolean)
+    Public Sub HandleEvent(code As EventCode, show As Boolean)
         If code = EventCode.StartGame Then
             VisibilityHelper.Visible(Page.ServerGrid, Not show)
             VisibilityHelper.Visible(Page.OptionsGrid, show)

@@ -35,7 +35,7 @@ Public NotInheritable Class VisibilityHelper
         Visible(UIEL, True)
     End Sub
 
-    Public Shared Sub aeg(UIEL As System.Windows.UIElement, modal As Boolean)
+    Public Shared Sub Toggle(UIEL As System.Windows.UIElement, modal As Boolean)
         If UIEL.Visibility = System.Windows.Visibility.Visible Then
             Close(UIEL)
         Else

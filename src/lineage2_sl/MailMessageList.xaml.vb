@@ -85,7 +85,7 @@ Partial Public NotInheritable Class MailMessageList
 
         If (mail Is Nothing) Then Return
 
-        ServiceLocator.GameClient.Session.ReadMe(mail.id)
+        ServiceLocator.GameClient.Session.ReadMail(mail.id)
 
         Me.CloseWindow()
     End Sub

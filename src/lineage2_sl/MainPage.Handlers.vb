@@ -48,46 +48,46 @@ Partial Public NotInheritable Class MainPage
         Select Case MainTabs.SelectedIndex
             Case 0, 5
                 If CtlTextBox4.Text.Length = 1 Then
-                    If CtlTextBox4.Text = StringDecoder.bfd(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(27)) Then
-                        CtlTextBox4.Text = StringDecoder.bfd("")
+                    If CtlTextBox4.Text = StringDecoder.Decode(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(27)) Then
+                        CtlTextBox4.Text = StringDecoder.Decode("")
                     End If
                 End If
             Case 1
                 If CtlTextBox4.Text.Length = 0 Then
-                    CtlTextBox4.Text = StringDecoder.bfd(ChrW(20))
+                    CtlTextBox4.Text = StringDecoder.Decode(ChrW(20))
                     MoveCaretToEnd()
                 ElseIf CtlTextBox4.Text.Length = 1 Then
-                    If CtlTextBox4.Text = StringDecoder.bfd(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(27)) Then
-                        CtlTextBox4.Text = StringDecoder.bfd(ChrW(20))
+                    If CtlTextBox4.Text = StringDecoder.Decode(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(27)) Then
+                        CtlTextBox4.Text = StringDecoder.Decode(ChrW(20))
                         MoveCaretToEnd()
                     End If
                 End If
             Case 2
                 If CtlTextBox4.Text.Length = 0 Then
-                    CtlTextBox4.Text = StringDecoder.bfd(ChrW(28))
+                    CtlTextBox4.Text = StringDecoder.Decode(ChrW(28))
                     MoveCaretToEnd()
                 ElseIf CtlTextBox4.Text.Length = 1 Then
-                    If CtlTextBox4.Text = StringDecoder.bfd(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(27)) Then
-                        CtlTextBox4.Text = StringDecoder.bfd(ChrW(28))
+                    If CtlTextBox4.Text = StringDecoder.Decode(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(27)) Then
+                        CtlTextBox4.Text = StringDecoder.Decode(ChrW(28))
                         MoveCaretToEnd()
                     End If
                 End If
             Case 3
                 If CtlTextBox4.Text.Length = 0 Then
-                    CtlTextBox4.Text = StringDecoder.bfd(ChrW(127))
+                    CtlTextBox4.Text = StringDecoder.Decode(ChrW(127))
                     MoveCaretToEnd()
                 ElseIf CtlTextBox4.Text.Length = 1 Then
-                    If CtlTextBox4.Text = StringDecoder.bfd(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(27)) Then
-                        CtlTextBox4.Text = StringDecoder.bfd(ChrW(127))
+                    If CtlTextBox4.Text = StringDecoder.Decode(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(27)) Then
+                        CtlTextBox4.Text = StringDecoder.Decode(ChrW(127))
                         MoveCaretToEnd()
                     End If
                 End If
             Case 4
                 If CtlTextBox4.Text.Length = 0 Then
-                    CtlTextBox4.Text = StringDecoder.bfd(ChrW(27))
+                    CtlTextBox4.Text = StringDecoder.Decode(ChrW(27))
                     MoveCaretToEnd()
-                ElseIf CtlTextBox4.Text.Length = 1 AndAlso (CtlTextBox4.Text = StringDecoder.bfd(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.bfd(ChrW(27))) Then
-                    CtlTextBox4.Text = StringDecoder.bfd(ChrW(27))
+                ElseIf CtlTextBox4.Text.Length = 1 AndAlso (CtlTextBox4.Text = StringDecoder.Decode(ChrW(20)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(28)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(127)) Or CtlTextBox4.Text = StringDecoder.Decode(ChrW(27))) Then
+                    CtlTextBox4.Text = StringDecoder.Decode(ChrW(27))
                     MoveCaretToEnd()
                 End If
         End Select
@@ -102,7 +102,7 @@ Partial Public NotInheritable Class MainPage
         Try
             CurrentApplication.Install()
         Catch ex As InvalidOperationException
-            MessageBox.Show(StringDecoder.bfd("kWZ" & ChrW(31) & "^OOSV\^KVPQ" & ChrW(31) & "VL" & ChrW(31) & "^SMZ^[F" & ChrW(31) & "VQLK^SSZ[" & ChrW(17)))
+            MessageBox.Show(StringDecoder.Decode("kWZ" & ChrW(31) & "^OOSV\^KVPQ" & ChrW(31) & "VL" & ChrW(31) & "^SMZ^[F" & ChrW(31) & "VQLK^SSZ[" & ChrW(17)))
         End Try
         VisibilityHelper.Close(InstallButton)
     End Sub
@@ -117,33 +117,33 @@ Partial Public NotInheritable Class MainPage
 
     Private Sub OnFirstOptionClick(sender As Object, e As RoutedEventArgs) Handles Button50.Click
         ProtocolSession.IsVerbose = False
-        Controller.akd(0UI)
+        Controller.ManageStore(0UI)
         VisibilityHelper.Close(HeaderGrid)
     End Sub
 
     Private Sub OnInventoryItemOpen(sender As Object, e As RoutedEventArgs) Handles CtlButton18.Click
         Dim item As ProtocolSession.ListingEntry = TryCast(CtlDataGrid6.SelectedItem, ProtocolSession.ListingEntry)
         If item IsNot Nothing Then
-            Controller.akg(CUInt(item.objectID))
+            Controller.UseItem(CUInt(item.objectID))
         End If
     End Sub
 
     Private Sub OnSecondOptionClick(sender As Object, e As RoutedEventArgs) Handles Button52.Click
         ProtocolSession.IsVerbose = False
-        Controller.akd(1UI)
+        Controller.ManageStore(1UI)
         VisibilityHelper.Close(HeaderGrid)
     End Sub
 
     Private Sub OnNavigateClick(sender As Object, e As RoutedEventArgs) Handles NavigateButton.Click
         If ClientState.ClientFlags = 0 Then
-            HtmlPage.Window.Navigate(New Uri(StringDecoder.bfd("WKKO" & ChrW(5) & ChrW(16) & ChrW(16) & "HHH" & ChrW(17) & "MOX" & ChrW(18) & "\SJ]" & ChrW(17) & "\PR" & ChrW(16) & "ZQ" & ChrW(16) & "O" & ChrW(18) & "MZXVLKZM")))
+            HtmlPage.Window.Navigate(New Uri(StringDecoder.Decode("WKKO" & ChrW(5) & ChrW(16) & ChrW(16) & "HHH" & ChrW(17) & "MOX" & ChrW(18) & "\SJ]" & ChrW(17) & "\PR" & ChrW(16) & "ZQ" & ChrW(16) & "O" & ChrW(18) & "MZXVLKZM")))
         Else
-            HtmlPage.Window.Navigate(New Uri(StringDecoder.bfd("WKKO" & ChrW(5) & ChrW(16) & ChrW(16) & "HHH" & ChrW(17) & "MOX" & ChrW(18) & "\SJ]" & ChrW(17) & "\PR" & ChrW(16) & "O" & ChrW(18) & "MZXVLKZM")))
+            HtmlPage.Window.Navigate(New Uri(StringDecoder.Decode("WKKO" & ChrW(5) & ChrW(16) & ChrW(16) & "HHH" & ChrW(17) & "MOX" & ChrW(18) & "\SJ]" & ChrW(17) & "\PR" & ChrW(16) & "O" & ChrW(18) & "MZXVLKZM")))
         End If
     End Sub
 
     Friend Sub OnWindowClosing(sender As Object, e As ClosingEventArgs)
-        If Application.Current.IsRunningOutOfBrowser AndAlso MessageBox.Show(StringDecoder.bfd("~MZ" & ChrW(31) & "FPJ" & ChrW(31) & "LJMZ" & ChrW(31) & "FPJ" & ChrW(31) & "H^QK" & ChrW(31) & "KP" & ChrW(31) & "\SPLZ" & ChrW(31) & "KWVL" & ChrW(31) & "^OOSV\^KVPQ" & ChrW(17)), StringDecoder.bfd("~OOSV\^KVPQ" & ChrW(31) & "lWJK[PHQ"), MessageBoxButton.OKCancel) <> MessageBoxResult.OK Then
+        If Application.Current.IsRunningOutOfBrowser AndAlso MessageBox.Show(StringDecoder.Decode("~MZ" & ChrW(31) & "FPJ" & ChrW(31) & "LJMZ" & ChrW(31) & "FPJ" & ChrW(31) & "H^QK" & ChrW(31) & "KP" & ChrW(31) & "\SPLZ" & ChrW(31) & "KWVL" & ChrW(31) & "^OOSV\^KVPQ" & ChrW(17)), StringDecoder.Decode("~OOSV\^KVPQ" & ChrW(31) & "lWJK[PHQ"), MessageBoxButton.OKCancel) <> MessageBoxResult.OK Then
             e.Cancel = True
         End If
     End Sub
@@ -157,7 +157,7 @@ Partial Public NotInheritable Class MainPage
     Private Sub OnDeleteItemClick(sender As Object, e As RoutedEventArgs) Handles CtlButton19.Click
         Dim item As ProtocolSession.ListingEntry = TryCast(CtlDataGrid6.SelectedItem, ProtocolSession.ListingEntry)
         If item IsNot Nothing Then
-            ByteStringConverter.afn(StringDecoder.bfd("|MFLK^SSVEZ" & ChrW(31) & "VKZR" & ChrW(0)), AddressOf OnDeleteConfirmed)
+            ByteStringConverter.Confirm(StringDecoder.Decode("|MFLK^SSVEZ" & ChrW(31) & "VKZR" & ChrW(0)), AddressOf OnDeleteConfirmed)
         End If
     End Sub
 
@@ -165,17 +165,17 @@ Partial Public NotInheritable Class MainPage
         If confirmed Then
             Dim item As ProtocolSession.ListingEntry = TryCast(CtlDataGrid6.SelectedItem, ProtocolSession.ListingEntry)
             If item IsNot Nothing Then
-                Controller.aki(CUInt(item.objectID), CULng(StaticHelpers.ParseNumber(item.count)))
+                Controller.CrystallizeItem(CUInt(item.objectID), CULng(StaticHelpers.ParseNumber(item.count)))
             End If
-            Controller.ajx()
+            Controller.RequestItemList()
         End If
     End Sub
 
     Private Sub OnSaveLogClick(sender As Object, e As RoutedEventArgs) Handles EleventhActionButton.Click
         Dim result As Boolean?
         Dim dialog As New SaveFileDialog()
-        dialog.Filter = StringDecoder.bfd("")
-        dialog.DefaultExt = StringDecoder.bfd("KGK")
+        dialog.Filter = StringDecoder.Decode("")
+        dialog.DefaultExt = StringDecoder.Decode("KGK")
         result = dialog.ShowDialog()
         Dim stream As Stream
         Dim writer As StreamWriter
@@ -190,7 +190,7 @@ Partial Public NotInheritable Class MainPage
 
     Private Sub OnLoadFileClick(sender As Object, e As RoutedEventArgs) Handles TwelfthActionButton.Click
         Dim dialog As New OpenFileDialog()
-        dialog.Filter = StringDecoder.bfd("")
+        dialog.Filter = StringDecoder.Decode("")
         dialog.Multiselect = False
         Dim result As Boolean? = dialog.ShowDialog()
         Dim stream As Stream
@@ -204,14 +204,14 @@ Partial Public NotInheritable Class MainPage
     End Sub
 
     Private Sub OnWebsiteClick(sender As Object, e As RoutedEventArgs) Handles WebsiteButton.Click
-        HtmlPage.Window.Navigate(New Uri(StringDecoder.bfd("") & ClientState.ResourceKey & StringDecoder.bfd(ChrW(16))), StringDecoder.bfd("`}S^QT"))
+        HtmlPage.Window.Navigate(New Uri(StringDecoder.Decode("") & ClientState.ResourceKey & StringDecoder.Decode(ChrW(16))), StringDecoder.Decode("`}S^QT"))
     End Sub
 
     Private Sub OnPreparingCellForEdit(sender As Object, e As DataGridPreparingCellForEditEventArgs) Handles CtlDataGrid3.PreparingCellForEdit
         If Not (CtlDataGrid3.SelectedIndex = -1) And e.Column Is CtlDataGrid3.Columns(1) Then
             Dim item As ProtocolSession.ListingEntry = TryCast(CtlDataGrid3.SelectedItem, ProtocolSession.ListingEntry)
             If item IsNot Nothing Then
-                Controller.ajp(CUInt(item.objectID), CULng(StaticHelpers.ParseNumber(item.count)))
+                Controller.TradeItemCount(CUInt(item.objectID), CULng(StaticHelpers.ParseNumber(item.count)))
             End If
         End If
     End Sub
@@ -225,12 +225,12 @@ Partial Public NotInheritable Class MainPage
             Next
             FifthInputTextBox.Text = builder.ToString()
         Else
-            FifthInputTextBox.Text = StringDecoder.bfd("")
+            FifthInputTextBox.Text = StringDecoder.Decode("")
         End If
     End Sub
 
     Private Sub OnLinkMouseUp(sender As Object, e As MouseButtonEventArgs) Handles ClickableLabel.MouseLeftButtonDown
-        HtmlPage.Window.Navigate(New Uri(StringDecoder.bfd("") & ClientState.ResourceKey & StringDecoder.bfd(ChrW(16) & "VQYP]PK" & ChrW(16))), StringDecoder.bfd("`}S^QT"))
+        HtmlPage.Window.Navigate(New Uri(StringDecoder.Decode("") & ClientState.ResourceKey & StringDecoder.Decode(ChrW(16) & "VQYP]PK" & ChrW(16))), StringDecoder.Decode("`}S^QT"))
     End Sub
 
     Private Sub ReservedHandler()
@@ -252,33 +252,33 @@ Partial Public NotInheritable Class MainPage
     End Sub
 
     Private Sub OnDownloadProgress(sender As Object, e As DownloadProgressChangedEventArgs)
-        ServiceLocator.sf.ara(LauncherWindow.LauncherPhase.Downloading, e.ProgressPercentage * 8.0 / 100.0)
+        ServiceLocator.Launcher.ShowProgress(LauncherWindow.LauncherPhase.Downloading, e.ProgressPercentage * 8.0 / 100.0)
     End Sub
 
     Private Sub OnStartGameClick(sender As Object, e As RoutedEventArgs) Handles Button62.Click
         VisibilityHelper.Close(HeaderGrid)
-        ServiceLocator.GameClient.Session.aib()
-        ServiceLocator.GameClient.ado(MainScreen.EventCode.StartGame, True)
+        ServiceLocator.GameClient.Session.Connect()
+        ServiceLocator.GameClient.HandleEvent(MainScreen.EventCode.StartGame, True)
     End Sub
 
     Private Sub OnScriptClick(sender As Object, e As RoutedEventArgs) Handles scriptButton.Click
-        VisibilityHelper.aeg(ClientState.VisualScript, False)
+        VisibilityHelper.Toggle(ClientState.VisualScript, False)
     End Sub
 
     Private Sub OnStopClick2(sender As Object, e As RoutedEventArgs) Handles MailButton.Click
         VisibilityHelper.Close(HeaderGrid)
-        ServiceLocator.GameClient.Session.ako()
+        ServiceLocator.GameClient.Session.Disconnect()
     End Sub
 
     Private Sub img1_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
         Dim entry As ProtocolSession.ListingEntry = TryCast(CtlDataGrid6.SelectedItem, ProtocolSession.ListingEntry)
         If entry IsNot Nothing Then
-            ServiceLocator.GameClient.Session.aid(AddressOf HandleObjectEvent, entry)
+            ServiceLocator.GameClient.Session.Post(AddressOf HandleObjectEvent, entry)
         End If
     End Sub
 
     Private Sub ResetConnection()
-        ServiceLocator.GameClient.Session.akb()
+        ServiceLocator.GameClient.Session.Reconnect()
     End Sub
 
     Private Sub ComboBox_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
@@ -293,13 +293,13 @@ Partial Public NotInheritable Class MainPage
             Dim FS As IsolatedStorageFileStream
             Dim F As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication
 
-            If F.DirectoryExists(StringDecoder.bfd("\PQYVX")) = False Then
-                F.CreateDirectory(StringDecoder.bfd("\PQYVX"))
+            If F.DirectoryExists(StringDecoder.Decode("\PQYVX")) = False Then
+                F.CreateDirectory(StringDecoder.Decode("\PQYVX"))
             End If
-            If F.FileExists(StringDecoder.bfd("")) = True Then
-                FS = New IsolatedStorageFileStream(StringDecoder.bfd(""), FileMode.Truncate, F)
+            If F.FileExists(StringDecoder.Decode("")) = True Then
+                FS = New IsolatedStorageFileStream(StringDecoder.Decode(""), FileMode.Truncate, F)
             Else
-                FS = F.CreateFile(StringDecoder.bfd(""))
+                FS = F.CreateFile(StringDecoder.Decode(""))
 
             End If
             Dim FW As New StreamWriter(FS)

@@ -18,7 +18,7 @@ Partial Public NotInheritable Class MainPage
     End Sub
 
     Private Sub OnObjectIdReceived(ByVal b As ProtocolSession.ListingEntry)
-        Controller.aih(CUInt(b.objectID))
+        Controller.ItemAction(CUInt(b.objectID))
     End Sub
 
     Public NotInheritable Class ItemRecord

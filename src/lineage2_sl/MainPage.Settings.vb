@@ -118,16 +118,16 @@ Partial Public NotInheritable Class MainPage
         ' flushed and the file closed before the store is released.
         Using h = IsolatedStorageFile.GetUserStoreForApplication
             ' Ensures the folder exists before the file path inside it is used.
-            If Not h.DirectoryExists(StringDecoder.bfd("\PQYVX")) Then
-                h.CreateDirectory(StringDecoder.bfd("\PQYVX"))
+            If Not h.DirectoryExists(StringDecoder.Decode("\PQYVX")) Then
+                h.CreateDirectory(StringDecoder.Decode("\PQYVX"))
             End If
             ' Any earlier file is removed, so the new contents never mix with old lines.
-            If h.FileExists(StringDecoder.bfd("\PQYVX" & ChrW(16) & "R^VQ" & ChrW(17) & "[^K")) Then
-                h.DeleteFile(StringDecoder.bfd("\PQYVX" & ChrW(16) & "R^VQ" & ChrW(17) & "[^K"))
+            If h.FileExists(StringDecoder.Decode("\PQYVX" & ChrW(16) & "R^VQ" & ChrW(17) & "[^K")) Then
+                h.DeleteFile(StringDecoder.Decode("\PQYVX" & ChrW(16) & "R^VQ" & ChrW(17) & "[^K"))
             End If
             ' FileMode.Create opens a new empty file at the same path inside the folder checked
             ' above.
-            Using i As IsolatedStorageFileStream = New IsolatedStorageFileStream(StringDecoder.bfd("\PQYVX" & ChrW(16) & "R^VQ" & ChrW(17) & "[^K"), FileMode.Create, h)
+            Using i As IsolatedStorageFileStream = New IsolatedStorageFileStream(StringDecoder.Decode("\PQYVX" & ChrW(16) & "R^VQ" & ChrW(17) & "[^K"), FileMode.Create, h)
                 Using j As StreamWriter = New StreamWriter(i)
                     ' Six lines of decimal text come first, in tab order, whether or not each tab
                     ' was changed this time.

@@ -19,7 +19,7 @@ Partial Public NotInheritable Class MainPage
         InitializeComponent()
         CurrentApplication = Application.Current
         ServiceLocator.Theme = Me
-        ServiceLocator.sf = New LauncherWindow(Me)
+        ServiceLocator.Launcher = New LauncherWindow(Me)
         Controller = New ProtocolSession()
         ServiceLocator.GameClient = New MainScreen With {.Page = Me, .Session = Controller}
         ClientState.VisualScript = New ScriptRunner()
