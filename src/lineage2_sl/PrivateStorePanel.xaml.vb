@@ -9,7 +9,7 @@ Partial Public NotInheritable Class PrivateStorePanel
     Public Sub New()
         InitializeComponent()
     End Sub
-    Public Sub RefreshPanel(ByVal a As Double, ByVal b As Double)
+    Public Sub RefreshPanel(ByVal slots As Double, ByVal itemCount As Double)
         AddButton.Content = ClientState.Text003
         RemoveButton.Content = ClientState.Text004
         TitleLabel.Content = ClientState.Text006
@@ -66,8 +66,8 @@ Partial Public NotInheritable Class PrivateStorePanel
                     Me.OptionComboBox.Visibility = Visibility.Collapsed
                 End If
             End If
-            Me.LoadingBar.Maximum = a
-            Me.LoadingBar.Value = b
+            Me.LoadingBar.Maximum = slots
+            Me.LoadingBar.Value = itemCount
             VisibilityHelper.Visible(Me.LoadingBar, True)
         End If
         Me.MoneyTextBox.Text = String.Format("{0}", ServiceLocator.GameClient.Session.AdenaTotal)
@@ -96,16 +96,16 @@ Partial Public NotInheritable Class PrivateStorePanel
         Me.CartGrid.ItemsSource = drr
         If Not ProtocolSession.IsVerbose Then VisibilityHelper.Show(Me, True)
     End Sub
-    Private Sub btDeleteItemSell(ByVal a As Object, ByVal b As RoutedEventArgs) Handles AddButton.Click
+    Private Sub btAddItem(ByVal a As Object, ByVal b As RoutedEventArgs) Handles AddButton.Click
         If Me.OfferGrid.SelectedIndex <> -1 Then
             Dim drr As List(Of ProtocolSession.ListingEntry) = Me.CartGrid.ItemsSource
             If drr Is Nothing Then drr = New List(Of ProtocolSession.ListingEntry)
             If ServiceLocator.GameClient.Session.IsStoreLoaded Then
                 Dim si As ProtocolSession.ListingEntry = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
                 If si.price = StringDecoder.Decode(ChrW(15)) Then Return
-                For Each xx As ProtocolSession.ShopItem In ServiceLocator.GameClient.Session._warehouseItems
-                    If si.objectID = xx.Key.ToString Then
-                        If xx.Enchant = 5 Or xx.Enchant = 4 Then
+                For Each shopItem As ProtocolSession.ShopItem In ServiceLocator.GameClient.Session._warehouseItems
+                    If si.objectID = shopItem.Key.ToString Then
+                        If shopItem.Enchant = 5 Or shopItem.Enchant = 4 Then
                             Dim dd As New ProtocolSession.ListingEntry(si.ItemName, StaticHelpers.ParseNumber(si.count), String.Format("{0}", CLng(StaticHelpers.ParseNumber(si.price))), si.objectID, si.bmp)
                             drr.Add(dd)
                         Else
@@ -119,16 +119,16 @@ Partial Public NotInheritable Class PrivateStorePanel
                 Next
             Else
                 Dim siU As New BuyContext
-                Dim pri As Boolean = True
+                Dim isNewRow As Boolean = True
                 siU.Item = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
                 If siU.Item.price = StringDecoder.Decode(ChrW(15)) Then Return
-                Dim gjp As Integer
+                Dim stockIndex As Integer
                 For index As Integer = 0 To drr.Count - 1
                     If drr(index).objectID = siU.Item.objectID Then
                         If siU.Item.count = StringDecoder.Decode(ChrW(18) & ChrW(14)) Then
-                            gjp = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesCartItem)
-                            If Not gjp = -1 Then
-                                siU.Item.count = ServiceLocator.GameClient.Session._warehouseItems(gjp).count.ToString
+                            stockIndex = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesCartItem)
+                            If Not stockIndex = -1 Then
+                                siU.Item.count = ServiceLocator.GameClient.Session._warehouseItems(stockIndex).count.ToString
                                 siU.Item.IsWholeStack = True
                                 drr(index).IsWholeStack = True
                             Else
@@ -142,24 +142,24 @@ Partial Public NotInheritable Class PrivateStorePanel
                         End If
                         drr(index).count = (CLng(StaticHelpers.ParseNumber(drr(index).count)) + CLng(StaticHelpers.ParseNumber(siU.Item.count))).ToString
                         drr(index).price = String.Format("{0}", CLng(StaticHelpers.ParseNumber(siU.Item.price)))
-                        pri = False
+                        isNewRow = False
                         Exit For
                     End If
                 Next
 
-                If pri Then
+                If isNewRow Then
                     If siU.Item.count = StringDecoder.Decode(ChrW(18) & ChrW(14)) Then
-                        gjp = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesNewItem)
-                        If Not gjp = -1 Then
-                            siU.Item.count = ServiceLocator.GameClient.Session._warehouseItems(gjp).count.ToString
+                        stockIndex = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesNewItem)
+                        If Not stockIndex = -1 Then
+                            siU.Item.count = ServiceLocator.GameClient.Session._warehouseItems(stockIndex).count.ToString
                             siU.Item.IsWholeStack = True
                         Else
                             siU.Item.count = StringDecoder.Decode(ChrW(15))
                             siU.Item.IsWholeStack = False
                         End If
-                        Dim df2 As New ProtocolSession.ListingEntry(siU.Item.ItemName, StaticHelpers.ParseNumber(siU.Item.count), String.Format("{0}", CLng(StaticHelpers.ParseNumber(siU.Item.price))), siU.Item.objectID, siU.Item.bmp)
-                        df2.IsWholeStack = siU.Item.IsWholeStack
-                        drr.Add(df2)
+                        Dim newRow As New ProtocolSession.ListingEntry(siU.Item.ItemName, StaticHelpers.ParseNumber(siU.Item.count), String.Format("{0}", CLng(StaticHelpers.ParseNumber(siU.Item.price))), siU.Item.objectID, siU.Item.bmp)
+                        newRow.IsWholeStack = siU.Item.IsWholeStack
+                        drr.Add(newRow)
                     Else
                         drr.Add(New ProtocolSession.ListingEntry(siU.Item.ItemName, StaticHelpers.ParseNumber(siU.Item.count), String.Format("{0}", CLng(StaticHelpers.ParseNumber(siU.Item.price))), siU.Item.objectID, siU.Item.bmp))
                     End If
@@ -168,8 +168,8 @@ Partial Public NotInheritable Class PrivateStorePanel
             Me.CartGrid.ItemsSource = Nothing
             Me.CartGrid.ItemsSource = drr
             Dim cost As ULong = 0
-            For Each ff As ProtocolSession.ListingEntry In drr
-                cost = cost + CULng(StaticHelpers.ParseNumber(ff.price)) * CULng(StaticHelpers.ParseNumber(ff.count))
+            For Each row As ProtocolSession.ListingEntry In drr
+                cost = cost + CULng(StaticHelpers.ParseNumber(row.price)) * CULng(StaticHelpers.ParseNumber(row.count))
             Next
             If ServiceLocator.GameClient.Session.IsStoreLoaded Then
                 Me.BalanceTextBox.Text = String.Format("{0}", CLng(StaticHelpers.ParseNumber(Me.MoneyTextBox.Text)) - cost)
@@ -177,25 +177,25 @@ Partial Public NotInheritable Class PrivateStorePanel
                 Me.BalanceTextBox.Text = String.Format("{0}", CLng(StaticHelpers.ParseNumber(Me.MoneyTextBox.Text)) + cost)
             End If
             If Not ServiceLocator.GameClient.Session.IsStoreLoaded Then
-                Dim ff2 As New SellContext
-                Dim indxU As Integer = 0
-                indxU = Me.OfferGrid.SelectedIndex
+                Dim sellContext As New SellContext
+                Dim selectedIndex As Integer = 0
+                selectedIndex = Me.OfferGrid.SelectedIndex
                 drr = Me.OfferGrid.ItemsSource
                 If drr Is Nothing Then drr = New List(Of ProtocolSession.ListingEntry)
-                ff2.Item = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
-                Dim idx3 As Integer = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf ff2.MatchesSelected)
-                If Not idx3 = -1 Then
-                    ff2.Item.count = Decimal.Subtract(ServiceLocator.GameClient.Session._warehouseItems(idx3).count, CLng(StaticHelpers.ParseNumber(ff2.Item.count))).ToString
-                    ServiceLocator.GameClient.Session._warehouseItems(idx3).count = CLng(StaticHelpers.ParseNumber(ff2.Item.count))
-                    If ServiceLocator.GameClient.Session._warehouseItems(idx3).count = 0 Then
+                sellContext.Item = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
+                Dim stockIndex As Integer = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf sellContext.MatchesSelected)
+                If Not stockIndex = -1 Then
+                    sellContext.Item.count = Decimal.Subtract(ServiceLocator.GameClient.Session._warehouseItems(stockIndex).count, CLng(StaticHelpers.ParseNumber(sellContext.Item.count))).ToString
+                    ServiceLocator.GameClient.Session._warehouseItems(stockIndex).count = CLng(StaticHelpers.ParseNumber(sellContext.Item.count))
+                    If ServiceLocator.GameClient.Session._warehouseItems(stockIndex).count = 0 Then
                         drr.RemoveAt(Me.OfferGrid.SelectedIndex)
-                        indxU = Me.OfferGrid.SelectedIndex - 1
+                        selectedIndex = Me.OfferGrid.SelectedIndex - 1
                     End If
                 End If
                 Me.OfferGrid.ItemsSource = Nothing
                 Me.OfferGrid.ItemsSource = drr
                 Try
-                    Me.OfferGrid.SelectedIndex = If(indxU > 0 And indxU < drr.Count, indxU, 0)
+                    Me.OfferGrid.SelectedIndex = If(selectedIndex > 0 And selectedIndex < drr.Count, selectedIndex, 0)
                     Me.OfferGrid.UpdateLayout()
                     If Me.OfferGrid.SelectedIndex >= 0 Then
                         Me.OfferGrid.ScrollIntoView(Me.OfferGrid.SelectedItem, Me.OfferGrid.Columns(0))
@@ -205,7 +205,7 @@ Partial Public NotInheritable Class PrivateStorePanel
             End If
         End If
     End Sub
-    Private Sub btDeleteItemBuy(ByVal a As Object, ByVal b As RoutedEventArgs) Handles RemoveButton.Click
+    Private Sub btRemoveItem(ByVal a As Object, ByVal b As RoutedEventArgs) Handles RemoveButton.Click
         If Me.CartGrid.SelectedIndex <> -1 Then
             Dim drr As List(Of ProtocolSession.ListingEntry)
             Dim cost As ULong
@@ -213,24 +213,24 @@ Partial Public NotInheritable Class PrivateStorePanel
                 Dim siU As New AddContext
                 drr = Me.OfferGrid.ItemsSource
                 If drr Is Nothing Then drr = New List(Of ProtocolSession.ListingEntry)
-                Dim pri As Boolean = True
+                Dim isNewRow As Boolean = True
                 siU.Item = TryCast(Me.CartGrid.SelectedItem, ProtocolSession.ListingEntry)
-                Dim gjp As Integer = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesWarehouseItem)
+                Dim stockIndex As Integer = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._warehouseItems, AddressOf siU.MatchesWarehouseItem)
                 For index As Integer = 0 To drr.Count - 1
                     If drr(index).objectID = siU.Item.objectID Then
                         drr(index).count = (CLng(StaticHelpers.ParseNumber(drr(index).count)) + CLng(StaticHelpers.ParseNumber(siU.Item.count))).ToString
-                        If Not gjp = -1 Then ServiceLocator.GameClient.Session._warehouseItems(gjp).count = CLng(StaticHelpers.ParseNumber(drr(index).count))
-                        pri = False
+                        If Not stockIndex = -1 Then ServiceLocator.GameClient.Session._warehouseItems(stockIndex).count = CLng(StaticHelpers.ParseNumber(drr(index).count))
+                        isNewRow = False
                         Exit For
                     End If
                 Next
 
-                If pri Then
-                    If gjp = -1 Then
-                        gjp = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._inventoryItems, AddressOf siU.MatchesInventoryItem)
-                        ServiceLocator.GameClient.Session._warehouseItems.Add(New ProtocolSession.ShopItem With {.count = ServiceLocator.GameClient.Session._inventoryItems(gjp).count, .Durability = ServiceLocator.GameClient.Session._inventoryItems(gjp).Durability, .ItemId = ServiceLocator.GameClient.Session._inventoryItems(gjp).ItemId, .name = ServiceLocator.GameClient.Session._inventoryItems(gjp).name, .Key = ServiceLocator.GameClient.Session._inventoryItems(gjp).Key, .price = ServiceLocator.GameClient.Session._inventoryItems(gjp).price, .Enchant = ServiceLocator.GameClient.Session._inventoryItems(gjp).Enchant})
+                If isNewRow Then
+                    If stockIndex = -1 Then
+                        stockIndex = StaticHelpers.FindIndex(ServiceLocator.GameClient.Session._inventoryItems, AddressOf siU.MatchesInventoryItem)
+                        ServiceLocator.GameClient.Session._warehouseItems.Add(New ProtocolSession.ShopItem With {.count = ServiceLocator.GameClient.Session._inventoryItems(stockIndex).count, .Durability = ServiceLocator.GameClient.Session._inventoryItems(stockIndex).Durability, .ItemId = ServiceLocator.GameClient.Session._inventoryItems(stockIndex).ItemId, .name = ServiceLocator.GameClient.Session._inventoryItems(stockIndex).name, .Key = ServiceLocator.GameClient.Session._inventoryItems(stockIndex).Key, .price = ServiceLocator.GameClient.Session._inventoryItems(stockIndex).price, .Enchant = ServiceLocator.GameClient.Session._inventoryItems(stockIndex).Enchant})
                     Else
-                        ServiceLocator.GameClient.Session._warehouseItems(gjp).count = CLng(StaticHelpers.ParseNumber(siU.Item.count))
+                        ServiceLocator.GameClient.Session._warehouseItems(stockIndex).count = CLng(StaticHelpers.ParseNumber(siU.Item.count))
                     End If
                     drr.Add(New ProtocolSession.ListingEntry(siU.Item.ItemName, StaticHelpers.ParseNumber(siU.Item.count), StaticHelpers.ParseNumber(siU.Item.price), siU.Item.objectID, siU.Item.bmp))
                 End If
@@ -243,8 +243,8 @@ Partial Public NotInheritable Class PrivateStorePanel
             Me.CartGrid.ItemsSource = Nothing
             Me.CartGrid.ItemsSource = drr
             cost = 0
-            For Each ff As ProtocolSession.ListingEntry In drr
-                cost = cost + CULng(StaticHelpers.ParseNumber(ff.price)) * CULng(StaticHelpers.ParseNumber(ff.count))
+            For Each row As ProtocolSession.ListingEntry In drr
+                cost = cost + CULng(StaticHelpers.ParseNumber(row.price)) * CULng(StaticHelpers.ParseNumber(row.count))
             Next
             If ServiceLocator.GameClient.Session.IsStoreLoaded Then
                 Me.BalanceTextBox.Text = String.Format("{0}", CLng(StaticHelpers.ParseNumber(Me.MoneyTextBox.Text)) - cost)
@@ -283,114 +283,114 @@ Partial Public NotInheritable Class PrivateStorePanel
         writer.Start()
         Select Case ServiceLocator.GameClient.Session.Phase
             Case ProtocolSession.SessionState.Buying
-                Dim ix As List(Of ItemInfo) = toItemPrivateSS1(dd.Items)
-                writer.WriteBuyList(0, dd.msg, dd.OptionIndex, ix)
+                Dim items As List(Of ItemInfo) = ToBuyList(dd.Items)
+                writer.WriteBuyList(0, dd.msg, dd.OptionIndex, items)
             Case ProtocolSession.SessionState.Selling
-                Dim ix As List(Of ItemInfo) = toItemPrivateSS2(dd.Items)
-                writer.WriteSellList(0, dd.msg, dd.OptionIndex, 0, ix)
+                Dim items As List(Of ItemInfo) = ToSellList(dd.Items)
+                writer.WriteSellList(0, dd.msg, dd.OptionIndex, 0, items)
             Case ProtocolSession.SessionState.PackageSelling
-                Dim ix As List(Of ItemInfo) = toItemPrivateSS2(dd.Items)
-                writer.WriteSellList(0, dd.msg, dd.OptionIndex, 1, ix)
+                Dim items As List(Of ItemInfo) = ToSellList(dd.Items)
+                writer.WriteSellList(0, dd.msg, dd.OptionIndex, 1, items)
             Case ProtocolSession.SessionState.DwarvenCrafting
-                Dim ix As List(Of ItemInfo) = toItemPrivateSPF(dd.Items)
-                writer.WriteCraftList(0, dd.msg, ix)
+                Dim items As List(Of ItemInfo) = ToCraftList(dd.Items)
+                writer.WriteCraftList(0, dd.msg, items)
             Case ProtocolSession.SessionState.CommonCrafting
-                Dim ix As List(Of ItemInfo) = toItemPrivateSPF(dd.Items)
-                writer.WriteCraftList(1, dd.msg, ix)
+                Dim items As List(Of ItemInfo) = ToCraftList(dd.Items)
+                writer.WriteCraftList(1, dd.msg, items)
         End Select
         writer.Finish()
         ClientState.VisualScript.Send(writer.ToArray())
         writer.Close()
     End Sub
-    Private Function toItemPrivateSPF(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
-        Dim rt As New List(Of ItemInfo)
+    Private Function ToCraftList(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
+        Dim result As New List(Of ItemInfo)
         Dim nx As ItemInfo
-        For Each sm22 As ProtocolSession.ListingEntry In dd
-            Dim n() As String = ImageResourceLoader.GetRecipeFields(CUInt(sm22.objectID))
+        For Each row As ProtocolSession.ListingEntry In dd
+            Dim n() As String = ImageResourceLoader.GetRecipeFields(CUInt(row.objectID))
             If Not n(1) = StringDecoder.Decode(ChrW(15)) Then
                 nx = New ItemInfo
                 nx.id = CUInt(n(4))
                 nx.SuccessRate = CByte(n(7))
-                nx.price = CLng(StaticHelpers.ParseNumber(sm22.price))
-                rt.Add(nx)
+                nx.price = CLng(StaticHelpers.ParseNumber(row.price))
+                result.Add(nx)
             End If
         Next
-        Return rt
+        Return result
     End Function
-    Private Function toItemPrivateSS1(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
+    Private Function ToBuyList(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
         Dim mm As ProtocolSession.ItemInfo
-        Dim rt As New List(Of ItemInfo)
+        Dim result As New List(Of ItemInfo)
         Dim nx As ItemInfo
-        For Each sm22 As ProtocolSession.ListingEntry In dd
-            mm = ServiceLocator.GameClient.Session.FindInventoryItem(CInt(sm22.objectID))
+        For Each row As ProtocolSession.ListingEntry In dd
+            mm = ServiceLocator.GameClient.Session.FindInventoryItem(CInt(row.objectID))
             If Not mm Is Nothing Then
                 nx = New ItemInfo
                 nx.id = mm.Level
-                nx.count = CLng(StaticHelpers.ParseNumber(sm22.count))
-                nx.price = CLng(StaticHelpers.ParseNumber(sm22.price))
+                nx.count = CLng(StaticHelpers.ParseNumber(row.count))
+                nx.price = CLng(StaticHelpers.ParseNumber(row.price))
                 nx.EnchantLevel = mm.EnchantLevel
                 nx.AttackElementType = mm.AttackElementType
                 nx.AttackElementPower = mm.AttackElementPower
                 For I As Integer = 0 To 5
                     nx.Resistances(I) = mm.Resistances(I)
                 Next
-                rt.Add(nx)
+                result.Add(nx)
                 Continue For
             End If
-            mm = ServiceLocator.GameClient.Session.FindWarehouseItem(CUInt(sm22.objectID))
+            mm = ServiceLocator.GameClient.Session.FindWarehouseItem(CUInt(row.objectID))
             If Not mm Is Nothing Then
                 nx = New ItemInfo
                 nx.id = mm.Level
-                nx.count = CLng(StaticHelpers.ParseNumber(sm22.count))
-                nx.price = CLng(StaticHelpers.ParseNumber(sm22.price))
+                nx.count = CLng(StaticHelpers.ParseNumber(row.count))
+                nx.price = CLng(StaticHelpers.ParseNumber(row.price))
                 nx.EnchantLevel = mm.EnchantLevel
                 nx.AttackElementType = mm.AttackElementType
                 nx.AttackElementPower = mm.AttackElementPower
                 For I As Integer = 0 To 5
                     nx.Resistances(I) = mm.Resistances(I)
                 Next
-                rt.Add(nx)
+                result.Add(nx)
             End If
         Next
-        Return rt
+        Return result
     End Function
-    Private Function toItemPrivateSS2(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
+    Private Function ToSellList(ByVal dd As List(Of ProtocolSession.ListingEntry)) As List(Of ItemInfo)
         Dim mm As ProtocolSession.ItemInfo
-        Dim rt As New List(Of ItemInfo)
+        Dim result As New List(Of ItemInfo)
         Dim nx As ItemInfo
-        For Each sm22 As ProtocolSession.ListingEntry In dd
-            mm = ServiceLocator.GameClient.Session.FindInventoryItem(CInt(sm22.objectID))
+        For Each row As ProtocolSession.ListingEntry In dd
+            mm = ServiceLocator.GameClient.Session.FindInventoryItem(CInt(row.objectID))
             If Not mm Is Nothing Then
                 nx = New ItemInfo
                 nx.id = mm.Level
-                If sm22.IsWholeStack Then
+                If row.IsWholeStack Then
                     nx.count = -1
                 Else
-                    nx.count = CLng(StaticHelpers.ParseNumber(sm22.count))
+                    nx.count = CLng(StaticHelpers.ParseNumber(row.count))
                 End If
-                nx.price = CLng(StaticHelpers.ParseNumber(sm22.price))
+                nx.price = CLng(StaticHelpers.ParseNumber(row.price))
                 nx.EnchantLevel = mm.EnchantLevel
                 nx.AttackElementType = mm.AttackElementType
                 nx.AttackElementPower = mm.AttackElementPower
                 For I As Integer = 0 To 5
                     nx.Resistances(I) = mm.Resistances(I)
                 Next
-                rt.Add(nx)
+                result.Add(nx)
             End If
         Next
-        Return rt
+        Return result
     End Function
 #Region "Window Control"
     Private dragStart As Point
     Private isDragging As Boolean = False
-    Private Sub StartDragMainPage(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles LayoutRoot.MouseLeftButtonDown
+    Private Sub StartDrag(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles LayoutRoot.MouseLeftButtonDown
         Me.LayoutRoot.CaptureMouse()
         dragStart = b.GetPosition(TryCast(a, UIElement))
         isDragging = True
         b.Handled = True
     End Sub
 
-    Private Sub DropDragMainPage(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles LayoutRoot.MouseLeftButtonUp
+    Private Sub DropDrag(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles LayoutRoot.MouseLeftButtonUp
         Me.LayoutRoot.ReleaseMouseCapture()
         If isDragging Then
             b.Handled = True
@@ -398,7 +398,7 @@ Partial Public NotInheritable Class PrivateStorePanel
         isDragging = False
     End Sub
 
-    Private Sub MoveDragMainPage(ByVal a As Object, ByVal b As MouseEventArgs) Handles LayoutRoot.MouseMove
+    Private Sub MoveDrag(ByVal a As Object, ByVal b As MouseEventArgs) Handles LayoutRoot.MouseMove
         If isDragging Then
             Me.TransformMove.X = b.GetPosition(Me).X - dragStart.X
             Me.TransformMove.Y = b.GetPosition(Me).Y - dragStart.Y
@@ -407,41 +407,41 @@ Partial Public NotInheritable Class PrivateStorePanel
     Private Sub ParentMove(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles OfferGrid.MouseLeftButtonDown
         b.Handled = True
     End Sub
-    Private Sub DisableEventHanle(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles CartGrid.MouseLeftButtonDown
+    Private Sub DisableEventHandle(ByVal a As Object, ByVal b As MouseButtonEventArgs) Handles CartGrid.MouseLeftButtonDown
         b.Handled = True
     End Sub
 #End Region
-    Private Sub ControlName_CellEditEnded(ByVal sender As Object, ByVal e As DataGridCellEditEndedEventArgs) Handles OfferGrid.CellEditEnded
+    Private Sub OfferGrid_CellEditEnded(ByVal sender As Object, ByVal e As DataGridCellEditEndedEventArgs) Handles OfferGrid.CellEditEnded
         Dim siU As ProtocolSession.ListingEntry = TryCast(Me.OfferGrid.SelectedItem, ProtocolSession.ListingEntry)
         If Not siU Is Nothing Then
-            Dim ej As Boolean = False
+            Dim isInvalid As Boolean = False
             If Not StaticHelpers.IsValidCount(siU.count) OrElse Not StaticHelpers.IsValidPrice(siU.price) Then
-                ej = True
+                isInvalid = True
             End If
-            For Each eqx As ProtocolSession.ShopItem In ServiceLocator.GameClient.Session._warehouseItems
-                If eqx.Key.ToString = siU.objectID Then
-                    If ej Then
-                        siU.count = eqx.count.ToString
-                        siU.price = eqx.price.ToString
+            For Each shopItem As ProtocolSession.ShopItem In ServiceLocator.GameClient.Session._warehouseItems
+                If shopItem.Key.ToString = siU.objectID Then
+                    If isInvalid Then
+                        siU.count = shopItem.count.ToString
+                        siU.price = shopItem.price.ToString
                     End If
                     If ServiceLocator.GameClient.Session.IsBusy Then
-                        If eqx.count <> CUInt(StaticHelpers.ParseNumber(siU.count)) Then
-                            siU.count = eqx.count.ToString
+                        If shopItem.count <> CUInt(StaticHelpers.ParseNumber(siU.count)) Then
+                            siU.count = shopItem.count.ToString
                         End If
                     ElseIf ServiceLocator.GameClient.Session.IsStoreLoaded Then
                         If CULng(StaticHelpers.ParseNumber(siU.count)) < 0 Then
-                            siU.count = eqx.count.ToString
+                            siU.count = shopItem.count.ToString
                         End If
                         If CULng(StaticHelpers.ParseNumber(siU.count)) * CULng(StaticHelpers.ParseNumber(siU.price)) > CLng(StaticHelpers.ParseNumber(Me.BalanceTextBox.Text)) Then
                             siU.price = String.Format("{0}", If(CLng(StaticHelpers.ParseNumber(Me.BalanceTextBox.Text)) > 0, Fix(CLng(StaticHelpers.ParseNumber(Me.BalanceTextBox.Text)) / CULng(StaticHelpers.ParseNumber(siU.count))), 0))
                         End If
                     Else
-                        If Not siU.count = StringDecoder.Decode(ChrW(18) & ChrW(14)) AndAlso (eqx.count < CULng(StaticHelpers.ParseNumber(siU.count)) Or CULng(StaticHelpers.ParseNumber(siU.count)) < 0) Then
-                            siU.count = eqx.count.ToString
+                        If Not siU.count = StringDecoder.Decode(ChrW(18) & ChrW(14)) AndAlso (shopItem.count < CULng(StaticHelpers.ParseNumber(siU.count)) Or CULng(StaticHelpers.ParseNumber(siU.count)) < 0) Then
+                            siU.count = shopItem.count.ToString
                         End If
                     End If
                     If CULng(StaticHelpers.ParseNumber(siU.price)) < 0 Then
-                        siU.price = eqx.price.ToString
+                        siU.price = shopItem.price.ToString
                     End If
                     Exit For
                 End If
@@ -456,7 +456,7 @@ Partial Public NotInheritable Class PrivateStorePanel
         End If
     End Sub
 
-    Private Sub btCloseMainPage(ByVal a As Object, ByVal b As RoutedEventArgs) Handles CloseButton.Click
+    Private Sub btClose(ByVal a As Object, ByVal b As RoutedEventArgs) Handles CloseButton.Click
         ProtocolSession.IsVerbose = False
         Select Case ServiceLocator.GameClient.Session.Phase
             Case ProtocolSession.SessionState.Buying
