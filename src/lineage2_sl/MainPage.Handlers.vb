@@ -265,7 +265,7 @@ Partial Public NotInheritable Class MainPage
         VisibilityHelper.Toggle(ClientState.VisualScript, False)
     End Sub
 
-    Private Sub OnStopClick2(sender As Object, e As RoutedEventArgs) Handles MailButton.Click
+    Private Sub OnStopClick(sender As Object, e As RoutedEventArgs) Handles MailButton.Click
         VisibilityHelper.Close(HeaderGrid)
         ServiceLocator.GameClient.Session.Disconnect()
     End Sub

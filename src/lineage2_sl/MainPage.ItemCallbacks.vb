@@ -14,7 +14,7 @@ Partial Public NotInheritable Class MainPage
     End Sub
 
     Private Sub HandleObjectEvent(ByVal b As Object)
-        Call New ItemAction(Of ProtocolSession.ListingEntry)(AddressOf OnObjectIdReceived).Invoke(CType(b, ProtocolSession.ListingEntry))
+        OnObjectIdReceived(CType(b, ProtocolSession.ListingEntry))
     End Sub
 
     Private Sub OnObjectIdReceived(ByVal b As ProtocolSession.ListingEntry)
@@ -59,7 +59,6 @@ Partial Public NotInheritable Class MainPage
         End Property
     End Class
     Public Delegate Sub NameCallback(ByVal name As String)
-    Public Delegate Sub ItemAction(Of T)(ByVal item As T)
     Public Delegate Sub IdStringCallback(ByVal type As UInteger, ByVal name As String)
     Public NotInheritable Class ResourceHolder
     End Class

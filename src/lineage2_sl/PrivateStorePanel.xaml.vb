@@ -15,12 +15,12 @@ Partial Public NotInheritable Class PrivateStorePanel
         TitleLabel.Content = ClientState.Text006
         ConfirmButton.Content = ClientState.Text005
         CloseButton.Content = ClientState.Text002
-        CType(OfferGrid.Columns(1), DataGridTextColumn).Header = ClientState.Text009
-        CType(OfferGrid.Columns(2), DataGridTextColumn).Header = ClientState.Text010
-        CType(OfferGrid.Columns(3), DataGridTextColumn).Header = ClientState.Text011
-        CType(CartGrid.Columns(1), DataGridTextColumn).Header = ClientState.Text009
-        CType(CartGrid.Columns(2), DataGridTextColumn).Header = ClientState.Text010
-        CType(CartGrid.Columns(3), DataGridTextColumn).Header = ClientState.Text011
+        OfferGrid.Columns(1).Header = ClientState.Text009
+        OfferGrid.Columns(2).Header = ClientState.Text010
+        OfferGrid.Columns(3).Header = ClientState.Text011
+        CartGrid.Columns(1).Header = ClientState.Text009
+        CartGrid.Columns(2).Header = ClientState.Text010
+        CartGrid.Columns(3).Header = ClientState.Text011
 
         If ServiceLocator.GameClient.Session.IsBusy Then
             CType(Me.TabHost.Items(0), TabItem).Header = ClientState.Text021
@@ -32,12 +32,12 @@ Partial Public NotInheritable Class PrivateStorePanel
             Me.MoneyTextBox.Visibility = Visibility.Collapsed
             Me.OptionCheckBox.Visibility = Visibility.Collapsed
             Me.OptionComboBox.Visibility = Visibility.Collapsed
-            CType(Me.OfferGrid.Columns(2), DataGridTextColumn).Visibility = Visibility.Collapsed
-            CType(Me.CartGrid.Columns(2), DataGridTextColumn).Visibility = Visibility.Collapsed
+            Me.OfferGrid.Columns(2).Visibility = Visibility.Collapsed
+            Me.CartGrid.Columns(2).Visibility = Visibility.Collapsed
             VisibilityHelper.Visible(Me.LoadingBar, False)
         Else
-            CType(Me.OfferGrid.Columns(2), DataGridTextColumn).Visibility = Visibility.Visible
-            CType(Me.CartGrid.Columns(2), DataGridTextColumn).Visibility = Visibility.Visible
+            Me.OfferGrid.Columns(2).Visibility = Visibility.Visible
+            Me.CartGrid.Columns(2).Visibility = Visibility.Visible
             If ServiceLocator.GameClient.Session.IsStoreLoaded Then
                 Me.OfferTitleLabel.Content = ClientState.Text007
                 Me.OfferSumLabel.Content = ClientState.Text027
